@@ -364,7 +364,7 @@ Partial Public Class Form1
 
     '==============================================================================
     Private Sub btnConvertFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
-                                Handles btnConvertFile.Click
+                                Handles btnConvertFile.Click, mnuConvertFile.Click
 
         subConvertFile()
 
@@ -549,7 +549,7 @@ Partial Public Class Form1
     End Sub
     '==============================================================================
     Private Sub btnExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
-    Handles btnExit.Click
+    Handles btnExit.Click, mnuExit.Click
 
         'saves the last program parameter options
         subSetRegistry()
@@ -648,6 +648,84 @@ Partial Public Class Form1
             cbElevUnitsInputFile.Focus()
 
         End If
+    End Sub
+    '================================================================================
+    Private Sub cbElevUnitsInputFile_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) _
+        Handles cbElevUnitsInputFile.SelectedIndexChanged
+        If Me.cbElevUnitsInputFile.DroppedDown = False Then
+
+            'sets the focus to the next control
+            tbOutputFile.Focus()
+
+        End If
+    End Sub
+    '================================================================================
+    Private Sub cbXYUnitsOutputFile_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) _
+        Handles cbXYUnitsOutputFile.SelectedIndexChanged
+        If Me.cbXYUnitsOutputFile.DroppedDown = False Then
+
+            'sets the focus to the next control
+            cbElevUnitsOutputFile.Focus()
+
+        End If
+    End Sub
+    '================================================================================
+    Private Sub cbElevUnitsOutputFile_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) _
+        Handles cbElevUnitsOutputFile.SelectedIndexChanged
+        If Me.cbElevUnitsOutputFile.DroppedDown = False Then
+
+            'sets the focus to the next control
+            cbXYPrecision.Focus()
+
+        End If
+    End Sub
+    '================================================================================
+    Private Sub cbXYPrecision_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) _
+        Handles cbXYPrecision.SelectedIndexChanged
+        If Me.cbXYPrecision.DroppedDown = False Then
+
+            'sets the focus to the next control
+            cbElevPrecision.Focus()
+
+        End If
+    End Sub
+    '================================================================================
+    Private Sub cbElevPrecision_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) _
+        Handles cbElevPrecision.SelectedIndexChanged
+        If Me.cbElevPrecision.DroppedDown = False Then
+
+            'sets the focus to the next control
+            btnConvertFile.Focus()
+
+        End If
+    End Sub
+    '================================================================================
+    Private Sub mnuF1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuF1.Click
+
+        'shows the F1 help of the control that has the focus
+        MessageBox.Show(HelpProvider1.GetHelpString(Me.ActiveControl), "F1 Help", MessageBoxButtons.OK, MessageBoxIcon.Information)
+
+    End Sub
+    '================================================================================
+    Private Sub mnuAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuAbout.Click
+
+        MessageBox.Show(Me.Text & vbCr & "Version " & sVersionDate, "About", MessageBoxButtons.OK, MessageBoxIcon.Information)
+
+    End Sub
+    '================================================================================
+    Private Sub mnuDNRGarmin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDNRGarmin.Click
+
+        'the HI flags and the elevation divide factor
+        Dim frmDNR As New frmDNRGarmin
+        frmDNR.ShowDialog()
+
+    End Sub
+    '================================================================================
+    Private Sub mnuApplyAdjustments_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuApplyAdjustments.Click
+
+        'Exit saves the setting
+        mnuApplyAdjustments.Checked = Not mnuApplyAdjustments.Checked
+
     End Sub
     '================================================================================
 End Class

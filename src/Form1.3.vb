@@ -5,6 +5,35 @@ Partial Public Class Form1
 #End Region
 
     ''' <summary>
+    ''' Twin of subSetDefaultFormatsOutput for the input side: sets the input units, and after
+    ''' start-up the input header-row flag, from the format file line of the selected input format.
+    ''' </summary>
+    Public Sub subSetDefaultFormatsInput()
+        Dim sInFormat As String
+        Dim sStringLine As String
+        Try
+            sStringLine = fcnInStringFile(sFullPathFormatFileName, cbFileFormatInputFile.Text, True, 1)
+            If sStringLine <> "" Then
+                ' The saved header-row setting is kept while the form loads.
+                If Not bFormLoaded Then
+                    cbHeaderRowInputFile.Checked = System.Convert.ToBoolean(fcnInString(sStringLine, "HeaderRow=", 1, ","))
+                End If
+                cbXYUnitsInputFile.Text = fcnInString(sStringLine, "XYUnits=", 1, ",")
+                cbElevUnitsInputFile.Text = fcnInString(sStringLine, "ElevUnits=", 1, """")
+                Exit Sub
+            End If
+        Catch expError As Exception
+
+        End Try
+
+        'If no match exit sub and exit with no selection
+        sInFormat = "The header row codeing in the 'PELVILIA File Formats.txt'" & Chr(13)
+        sInFormat = sInFormat & "is not correct.  Please revise this file."
+        MessageBox.Show(sInFormat, "Incorrect Format", MessageBoxButtons.OK, MessageBoxIcon.Information)
+
+    End Sub
+
+    ''' <summary>
     ''' Sets the output units, and on first load the output header-row flag, from the first line of
     ''' the format file whose text contains the selected output format name anywhere. Because the
     ''' match is a substring test, the order of lines in the file decides which definition wins.
@@ -89,6 +118,7 @@ Partial Public Class Form1
         sRegPrecisionElevOutput = cbElevPrecision.Text
         sRegFormLocationX = Me.Location.X.ToString
         sRegFormLocationY = Me.Location.Y.ToString
+        sRegApplyDNRGarminAdjustments = mnuApplyAdjustments.Checked.ToString
 
         Dim objR As New clsRegistry
 
@@ -117,6 +147,7 @@ Partial Public Class Form1
         ' FormWidth, the same keys subGetRegistry reads.
         objR.fcnSetValue(sRegistryPath, "FormHeight", sRegViewFormHeight)
         objR.fcnSetValue(sRegistryPath, "FormWidth", sRegViewFormWidth)
+        objR.fcnSetValue(sRegistryPath, "ApplyDNRGarminAdjustments", sRegApplyDNRGarminAdjustments)
 
     End Sub
 
@@ -143,10 +174,11 @@ Partial Public Class Form1
         sRegHeaderRowOutput = objR.fcnGetValue(sRegistryPath, "HeaderRowOutput", "False")
         sRegXYUnitsOutput = objR.fcnGetValue(sRegistryPath, "XYUnitsOutput", "International Feet")
         sRegElevUnitsOutput = objR.fcnGetValue(sRegistryPath, "ElevUnitsOutput", "International Feet")
-        ' The leading space matches the items added in subPopulateDelimeterType.
+        ' The leading space matches the items added in subPopulateDelimeterType and
+        ' subPopulatePrecisionBoxes.
         sRegDelimiterOutput = objR.fcnGetValue(sRegistryPath, "DelimiterOutput", " Comma")
-        sRegPrecisionXYOutput = objR.fcnGetValue(sRegistryPath, "PrecisionXYOutput", "0.0000")
-        sRegPrecisionElevOutput = objR.fcnGetValue(sRegistryPath, "PrecisionElevOutput", "0.0000")
+        sRegPrecisionXYOutput = objR.fcnGetValue(sRegistryPath, "PrecisionXYOutput", " 0.0000")
+        sRegPrecisionElevOutput = objR.fcnGetValue(sRegistryPath, "PrecisionElevOutput", " 0.0000")
         sRegFormLocationX = objR.fcnGetValue(sRegistryPath, "FormLocationX", "100")
         sRegFormLocationY = objR.fcnGetValue(sRegistryPath, "FormLocationY", "100")
         sRegViewFormLocationX = objR.fcnGetValue(sRegistryPath, "ViewFormLocationX", "100")
@@ -441,6 +473,164 @@ NextrecordOut:
     End Sub
 
     Public Sub subDetermineDelimiterTypeOutput()
+        'Comma, Space or Tab, without the leading space of the list item
+        sDelimiterTypeOutput = Trim(cbDelimiter.Text)
+    End Sub
+
+    Public Sub subBtnInputFile_Clicked()
+        'Opens the file browser dialog in the last input folder
+        ofdInputFile.InitialDirectory = sDefaultFolderInputFiles
+        If ofdInputFile.ShowDialog() = DialogResult.OK Then
+            sInputFileName = ofdInputFile.FileName
+            tbInputFile.Text = sInputFileName
+            sDefaultFolderInputFiles = System.IO.Path.GetDirectoryName(sInputFileName)
+            subSetToolTip()
+        End If
+    End Sub
+
+    Public Sub subBtnOutputFile_Clicked()
+        'Opens the file browser dialog in the last output folder; the file may be new
+        ofdOutputFile.InitialDirectory = sDefaultFolderOutputFiles
+        ofdOutputFile.CheckFileExists = False
+        If ofdOutputFile.ShowDialog() = DialogResult.OK Then
+            sOutputFileName = ofdOutputFile.FileName
+            tbOutputFile.Text = sOutputFileName
+            sDefaultFolderOutputFiles = System.IO.Path.GetDirectoryName(sOutputFileName)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Converts the input file to the output file with the choices on the form, then shows the
+    ''' result. A step that sets bTerminateRun stops the run.
+    ''' </summary>
+    Public Sub subConvertFile()
+        Dim sFormatInput, sFormatOutput, sLettersInput, sLettersOutput As String
+        Dim sCodeInput, sDelimiterTypeInput, sOutputText As String
+        Dim arrLettersInput, arrLettersOutput, arrColWidths, arrOutputWidths As Array
+        Dim arrAllColumns, arrInput, arrOutput, arrElevComment, arrValidLines As Array
+        Dim iElevCol, iCommentCol, r, c As Integer
+
+        Try
+            'Get the choices from the form
+            bTerminateRun = False
+            sInputFileName = tbInputFile.Text
+            sOutputFileName = tbOutputFile.Text
+            bInputHeaderRow = cbHeaderRowInputFile.Checked
+            bOutputHeaderRow = cbHeaderRowOutputFile.Checked
+            sXYPrecision = Trim(cbXYPrecision.Text)
+            sElevPrecision = Trim(cbElevPrecision.Text)
+            subDetermineDelimiterTypeOutput()
+            sFormatInput = cbFileFormatInputFile.Text
+            sFormatOutput = cbFileFormatOutputFile.Text
+
+            'Read the input file, one column per format letter
+            sLettersInput = fcnFormatLettersInput(sFormatInput)
+            If fcnSpecialFormatCode(sFormatInput, sFullPathFormatFileName) Then
+                sFullPathSpecialFormatFileName = Application.StartupPath & "\" & sSpecialFormatFileName
+                If System.IO.File.Exists(sFullPathSpecialFormatFileName) = False Then subCreateSpecialPELVILIAFormatFile()
+                arrValidLines = fcnInStringFileExtract(sFullPathSpecialFormatFileName, sSpecialValidRowKey, fcnTrimString(sFormatInput))
+                'the layout with the most letters names the columns
+                arrLettersInput = New String() {}
+                For r = 0 To arrValidLines.Length - 1
+                    arrColWidths = fcnConvertStringToArray(fcnInString2(arrValidLines.GetValue(r), Chr(34), 5, Chr(34)))
+                    If arrColWidths.Length >= arrLettersInput.Length Then arrLettersInput = arrColWidths
+                Next
+                arrInput = fcnSpecialFormatCodeInputFile(sFormatCode1F, arrValidLines)
+            Else
+                arrLettersInput = fcnConvertStringToArray(sLettersInput)
+                sCodeInput = fcnCheckDelimited_FW(sFormatInput, sFullPathFormatFileName)
+                If sCodeInput = sFormatCode1D Then
+                    sDelimiterTypeInput = fcnDetermineDelimiterTypeInput(sInputFileName)
+                    If bTerminateRun Then Exit Sub
+                    arrAllColumns = fcnCreateInputFile(sCodeInput, fcnConvertStringToArrAll(sLettersInput), sLettersInput, sDelimiterTypeInput)
+                ElseIf sCodeInput = sFormatCode1F Then
+                    arrColWidths = fcnConvertFW_StringToArray(sLettersInput, fcnNumberOfFileColumns(sLettersInput, True))
+                    arrAllColumns = fcnCreateInputFile(sCodeInput, arrColWidths, sLettersInput, "", fcnCalculateFW_ColWidths(arrColWidths))
+                Else
+                    Exit Sub
+                End If
+                If bTerminateRun Then Exit Sub
+                'keep the lettered columns
+                arrInput = fcnTrimArray(sLettersInput, fcnValidInputColLetters(sLettersInput), arrAllColumns)
+            End If
+            If bTerminateRun Then Exit Sub
+            arrInput = fcnTrimArraySpaces(arrInput)
+
+            'Put the columns in the order of the output format
+            sLettersOutput = fcnFormatLettersInput(sFormatOutput)
+            sDelimitedCodeOutput = fcnCheckDelimited_FW(sFormatOutput, sFullPathFormatFileName)
+            If sDelimitedCodeOutput = "" Then Exit Sub
+            arrLettersOutput = fcnConvertStringToArray(sLettersOutput)
+            If fcnCheckInputOutputFormats(arrLettersInput, arrLettersOutput) = False Then
+                sFormatOutput = "The output format has a format letter that is not part" & Chr(13)
+                sFormatOutput = sFormatOutput & "of the input format.  Select another output format."
+                MessageBox.Show(sFormatOutput, "Format Error", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
+            End If
+            arrOutput = fcnFormatCodeOutputFile(fcnCreateOutputFormatCodeArray(arrLettersInput, arrLettersOutput), arrInput)
+            If bTerminateRun Then Exit Sub
+
+            'DNRGarmin input: the elevation and comment are taken again from all the columns
+            If _converter.fcnInStringB(sFormatInput, sDNRGarmin) Then
+                arrElevComment = fcnExtractElev_Comment_Field_DNRGarmin(arrAllColumns, sLettersInput)
+                If mnuApplyAdjustments.Checked And _converter.fcnInStringB(sLettersInput, "Z") Then
+                    subApplyDNRGarminAdjustments(arrElevComment)
+                    If bTerminateRun Then Exit Sub
+                End If
+                iElevCol = fcnDetermineElevLocation(arrOutput, fcnConvertArrayToString1(arrLettersOutput))
+                iCommentCol = fcnDetermineCommentLocation(arrOutput, fcnConvertArrayToString1(arrLettersOutput))
+                For r = 0 To arrOutput.GetUpperBound(0)
+                    If iElevCol < arrLettersOutput.Length Then arrOutput.SetValue(Trim(arrElevComment.GetValue(r, 0)), r, iElevCol)
+                    If iCommentCol < arrLettersOutput.Length Then arrOutput.SetValue(Trim(arrElevComment.GetValue(r, 1)), r, iCommentCol)
+                Next
+            End If
+
+            'Units and precision
+            arrOutput = arrConvert(arrOutput, fcnConversionByLetters(fcnConversionFormula(arrOutput, arrLettersOutput), arrLettersOutput), arrLettersOutput)
+            If bTerminateRun Then Exit Sub
+            arrOutput = fcnGenerateHeaderRow(arrOutput, arrLettersInput, arrLettersOutput)
+            If _converter.fcnInStringB(sFormatOutput, sDNRGarminOutputFlag) Then
+                arrOutput = fcnAddColumnToArray(arrOutput, "WAYPOINT")
+            End If
+
+            'Fixed width: each cell fills its column
+            If sDelimitedCodeOutput = sFormatCode1F Then
+                arrOutputWidths = fcnCalculateFW_ColWidths(fcnConvertFW_StringToArray(sLettersOutput, arrLettersOutput.Length))
+                For r = 0 To arrOutput.GetUpperBound(0)
+                    For c = 0 To arrOutputWidths.Length - 1
+                        arrOutput.SetValue(System.Convert.ToString(arrOutput.GetValue(r, c)).PadRight(arrOutputWidths.GetValue(c)), r, c)
+                    Next
+                Next
+            End If
+
+            'Write the output file
+            sOutputText = fcnGenerateOutputFile(arrOutput, sDelimitedCodeOutput, arrLettersOutput, bOutputHeaderRow, sFormatOutput)
+            If fcnOverwiteOutputFile(arrOutput) = False Then Exit Sub
+            Dim fileData As New System.IO.StreamWriter(sOutputFileName)
+            fileData.Write(sOutputText)
+            fileData.Close()
+
+            'Show the output file
+            Dim frmView As New frmViewOutput
+            frmView.FileName = sOutputFileName
+            frmView.XLocation = System.Convert.ToInt32(sRegViewFormLocationX)
+            frmView.YLocation = System.Convert.ToInt32(sRegViewFormLocationY)
+            frmView.FormHeight = System.Convert.ToInt32(sRegViewFormHeight)
+            frmView.FormWidth = System.Convert.ToInt32(sRegViewFormWidth)
+            frmView.xlText = sOutputText
+            frmView.NoOfColumns = CInt(arrOutput.Length / (arrOutput.GetUpperBound(0) + 1))
+            frmView.xlColPosition = fcnxlColumnStartingPos(arrOutputWidths)
+            frmView.xlDelimiter = sDelimiterTypeOutput
+            frmView.arrOutput = arrOutput
+            frmView.ShowDialog()
+            sRegViewFormLocationX = frmView.XLocation.ToString
+            sRegViewFormLocationY = frmView.YLocation.ToString
+            sRegViewFormHeight = frmView.FormHeight.ToString
+            sRegViewFormWidth = frmView.FormWidth.ToString
+
+        Catch expError As Exception
+            MessageBox.Show(expError.ToString, "Conversion Failed", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End Try
 
     End Sub
 

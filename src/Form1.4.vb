@@ -201,6 +201,58 @@ Partial Public Class Form1
         fcnExtractElev_Comment_Field_DNRGarmin = ElevCommentArray
     End Function
 
+    ''' <summary>
+    ''' Turns the DNR Garmin elevation fields (column 0, comment in column 1) into elevations, in
+    ''' file order. Each field divided by sRegDivideElevField is a reading. A row whose comment
+    ''' holds a valid HI flag is set up on a benchmark: its elevation is asked for, and the
+    ''' benchmark elevation + the reading is the instrument height elevation. Each later row is
+    ''' that elevation less its reading. Rows before any HI row keep their reading.
+    ''' </summary>
+    Public Sub subApplyDNRGarminAdjustments(ByVal ElevCommentArray As Array)
+        Dim r As Integer
+        Dim dReading, dBMElevation As Double
+        Dim sHIFlag, sComment As String
+        Dim bHIRow, bHIFound As Boolean
+        Dim arrHIFlag As Array
+        Dim frmDNR As New frmDNRGarmin
+
+        arrHIFlag = frmDNR.fcnConvertStringToArray(sRegHIFlag)
+        For r = 0 To ElevCommentArray.GetUpperBound(0)
+            dReading = System.Convert.ToDouble(ElevCommentArray.GetValue(r, 0)) / System.Convert.ToDouble(sRegDivideElevField)
+            sComment = System.Convert.ToString(ElevCommentArray.GetValue(r, 1))
+            bHIRow = False
+            If Not arrHIFlag Is Nothing Then
+                For Each sHIFlag In arrHIFlag
+                    If InStr(sComment, sHIFlag) > 0 Then bHIRow = True
+                Next
+            End If
+            If bHIRow Then
+                'ask for the benchmark elevation
+                Dim frmBM As New BenchmarkForm
+                frmBM.ShowDialog()
+                bValidInputBoxHIElevation = IsNumeric(frmBM.tbElev.Text)
+                If bValidInputBoxHIElevation Then
+                    dBMElevation = System.Convert.ToDouble(frmBM.tbElev.Text)
+                    dInputBoxHIElevation = dBMElevation + dReading
+                    bValidInputBoxHIElevation = dInputBoxHIElevation >= iMinHI And dInputBoxHIElevation <= iMaxHI
+                End If
+                If Not bValidInputBoxHIElevation Then
+                    sComment = "The benchmark elevation for the HI row " & sComment & " is not valid." & vbCr
+                    sComment &= "The instrument height elevation must be from " & iMinHI & " to " & iMaxHI & "."
+                    MessageBox.Show(sComment, "Invalid HI Elevation", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    bTerminateRun = True
+                    Exit Sub
+                End If
+                ElevCommentArray.SetValue(dBMElevation.ToString, r, 0)
+                bHIFound = True
+            ElseIf bHIFound Then
+                ElevCommentArray.SetValue((dInputBoxHIElevation - dReading).ToString, r, 0)
+            Else
+                ElevCommentArray.SetValue(dReading.ToString, r, 0)
+            End If
+        Next
+    End Sub
+
     Public Function fcnDetermineElevLocation(ByVal InputArrayAllColumns As Array, ByVal ColCodes As String) As Integer
         ' this function determines the column in the output array that will need to be converted if the conversion matrix is to be applied
         Dim c As Integer
@@ -484,21 +536,22 @@ fcnCombineArrays_Skip:
                     End If
 
                     If sCurrentFormatLetter = "D" Then
-                        If iRowCnt <> 0 Then 'The header row contains the "Type" instead of the comment from the D col from the 
+                        If iRowCnt <> 0 Or HeaderRow = False Then 'The header row contains the "Type" instead of the comment from the D col from the 
                             'convert format. The "Type" is going to be part of the index col and will be added at the last iteration
                             'of the function
 
                             If sDelimitedCodeOutput = "Delimited" Then
                                 ' Delimited comment fields are wrapped in double quotes, so commas
                                 ' or spaces inside a description stay within one field. The
-                                ' separator follows the closing quote.
-                                sColLetter = """" & sColLetter & """" & Chr(iASCII_CodeValue)
+                                ' separator follows the closing quote unless it is the last column.
+                                sColLetter = """" & sColLetter & """"
+                                If iColCnt <> iNoOfColumns - 1 Then sColLetter &= Chr(iASCII_CodeValue)
                                 sLine &= sColLetter
                             ElseIf sDelimitedCodeOutput = "FixedWidth" Then
                                 sLine &= sColLetter
                             End If
                         ElseIf iColCnt = iNoOfColumns - 1 And HeaderRow = True And iRowCnt = 0 Then 'this else if statement prevents the Type column from being missing the "Type Column letter in generating the output file.
-                            If bInputHeaderRow = False And bOutputHeaderRow = False Then 'If the Type row label is not from the input file then generate a type label
+                            If bInputHeaderRow = False Then 'If the Type row label is not from the input file then generate a type label
                                 sLine &= sCurrentFormatLetter '110705
                             End If
                         ElseIf iColCnt = iNoOfColumns - 1 And HeaderRow = False And iRowCnt = 0 Then
@@ -829,7 +882,7 @@ ContinueReading:
                     sTempLine = reader.ReadLine
                     For iColCnt = 0 To 1
                         iNoOfFormatCodes = LetterCodes.Length
-                        sUnitName = fcnExtractField(sTempLine, iColCnt, ",", iNoOfFormatCodes)
+                        sUnitName = fcnExtractField(sTempLine, iColCnt, 44, iNoOfFormatCodes)
                         arrFileConvFactor.SetValue(sUnitName, iRowCnt, iColCnt)
                         If iColCnt = 1 Then iRowCnt += 1
                     Next iColCnt
