@@ -560,10 +560,11 @@ Partial Public Class Form1
     End Sub
     '==============================================================================
     Private Sub cbFileFormatInputFile_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) _
-        Handles cbFileFormatInputFile.SelectedIndexChanged
+        Handles cbFileFormatInputFile.SelectedIndexChanged, cbFileFormatInputFile.DropDownClosed
 
         ' Acts only when the list is not dropped down. Changes fired while the list is open are
-        ' skipped, so defaults and focus move only on a closed selection.
+        ' skipped, so defaults and focus move only on a closed selection; DropDownClosed runs it
+        ' for a selection made in the open list.
         If Me.cbFileFormatInputFile.DroppedDown = False Then
 
             'if the output format is fixed width then
@@ -597,7 +598,7 @@ Partial Public Class Form1
     End Sub
     '================================================================================
     Private Sub cbFileFormatOutputFile_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) _
-        Handles cbFileFormatOutputFile.SelectedIndexChanged
+        Handles cbFileFormatOutputFile.SelectedIndexChanged, cbFileFormatOutputFile.DropDownClosed
 
         If Me.cbFileFormatOutputFile.DroppedDown = False Then
             'if the output format is fixed width then
