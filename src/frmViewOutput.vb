@@ -428,6 +428,11 @@ Public Class frmViewOutput
         ' Open the working file
         myProcess.StartInfo.FileName = sOutputFileName
         myProcess.StartInfo.WindowStyle = ProcessWindowStyle.Normal
+        ' Under Mono the file goes to the desktop's opener, xdg-open.
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            myProcess.StartInfo.FileName = "xdg-open"
+            myProcess.StartInfo.Arguments = """" & sOutputFileName & """"
+        End If
 
         Try
             ' Run the external process

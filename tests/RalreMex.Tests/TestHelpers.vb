@@ -1,0 +1,91 @@
+Imports System.IO
+Imports System.Reflection
+Imports Microsoft.Win32
+
+''' <summary>
+''' Starts the program's window as the program does and answers its modal windows (dialogs,
+''' message boxes, the output viewer) from a timer while the program waits for them.
+''' </summary>
+Module TestHelpers
+
+    Public sDataFolder As String
+    Public Messages As New List(Of String)
+    Private Answers As New Queue(Of KeyValuePair(Of String, Action(Of Form)))
+    Private WithEvents tmrAnswer As New Timer With {.Interval = 100}
+
+    'A first start: no saved settings, no format or units file, an empty data folder.
+    Public Function fcnStartForm(Optional ByVal bFirstStart As Boolean = True) As Form1
+        If bFirstStart Then
+            Registry.CurrentUser.DeleteSubKeyTree("Software\FENNERIO", False)
+            File.Delete(Path.Combine(Application.StartupPath, sFormatFileName))
+            File.Delete(Path.Combine(Application.StartupPath, sUnitsFileName))
+            File.Delete(Path.Combine(Application.StartupPath, sSpecialFormatFileName))
+        End If
+        sDataFolder = Path.Combine(Path.GetTempPath(), "pelvilia-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sDataFolder)
+        Messages.Clear()
+        Answers.Clear()
+        Dim frm As New Form1
+        frm.Show()
+        Application.DoEvents()
+        Return frm
+    End Function
+
+    Public Function fcnDataFile(ByVal sName As String, ByVal sText As String) As String
+        Dim sFile As String = Path.Combine(sDataFolder, sName)
+        File.WriteAllText(sFile, sText)
+        Return sFile
+    End Function
+
+    'Picks the first item of a list that starts with sText, as a user's pick does.
+    Public Sub subChoose(ByVal cb As ComboBox, ByVal sText As String)
+        cb.SelectedIndex = cb.FindString(sText)
+        Assert.NotEqual(-1, cb.SelectedIndex)
+    End Sub
+
+    'The next modal window of this type gets this answer.
+    Public Sub subAnswer(ByVal sFormType As String, ByVal Answer As Action(Of Form))
+        Answers.Enqueue(New KeyValuePair(Of String, Action(Of Form))(sFormType, Answer))
+        tmrAnswer.Start()
+    End Sub
+
+    'A message box is noted and answered with the button of that text.
+    Public Sub subAnswerMessage(Optional ByVal sButton As String = "OK")
+        subAnswer("MessageBoxForm", Sub(f) fcnButton(f, sButton).PerformClick())
+    End Sub
+
+    Public Function fcnButton(ByVal frm As Form, ByVal sText As String) As Button
+        Return frm.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = sText)
+    End Function
+
+    Private Sub tmrAnswer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrAnswer.Tick
+        If Answers.Count = 0 Then
+            tmrAnswer.Stop()
+            Exit Sub
+        End If
+        For Each frm As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If frm.Modal And frm.Visible And frm.GetType().Name = Answers.Peek().Key Then
+                If frm.GetType().Name = "MessageBoxForm" Then
+                    Messages.Add(frm.Text & ": " & frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm))
+                End If
+                Answers.Dequeue().Value.Invoke(frm)
+                Exit For
+            End If
+        Next
+    End Sub
+
+    'The viewer's text, then Close.
+    Public Function fcnConvert(ByVal frm As Form1) As String
+        Dim sShown As String = Nothing
+        subAnswer("frmViewOutput", Sub(f)
+                                       sShown = CType(f, frmViewOutput).tbOutput.Text
+                                       CType(f, frmViewOutput).btnClose.PerformClick()
+                                   End Sub)
+        frm.btnConvertFile.PerformClick()
+        Return sShown
+    End Function
+
+    Public Function fcnCallKey(ByVal frm As Form, ByVal Key As Keys) As Object
+        Return frm.GetType().GetMethod("ProcessDialogKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {Key})
+    End Function
+End Module
