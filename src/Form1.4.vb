@@ -331,7 +331,7 @@ Partial Public Class Form1
         iNoOfRowsOutputArray = OutputArray.GetUpperBound(0) + 1 'Determines the no of rows in the array
         iNoOfColsOutputArray = CInt(OutputArray.Length / (OutputArray.GetUpperBound(0) + 1))
         'Create an array one column (index only )wider (i.e., the type column) than the original array
-        Dim OutputArrayNew(iNoOfRowsOutputArray - 1, iNoOfColsOutputArray + 1) As String
+        Dim OutputArrayNew(iNoOfRowsOutputArray - 1, iNoOfColsOutputArray) As String
         For iColNo = 0 To iNoOfRowsOutputArray - 1
             ' The loop variable walks rows, not columns. With an output header, row 0 gets six
             ' fixed labels in columns 0 to 5, which needs a source of at least four columns or

@@ -25,6 +25,7 @@ Module TestHelpers
         Directory.CreateDirectory(sDataFolder)
         Messages.Clear()
         Answers.Clear()
+        tmrAnswer.Start()
         Dim frm As New Form1
         frm.Show()
         Application.DoEvents()
@@ -46,7 +47,6 @@ Module TestHelpers
     'The next modal window of this type gets this answer.
     Public Sub subAnswer(ByVal sFormType As String, ByVal Answer As Action(Of Form))
         Answers.Enqueue(New KeyValuePair(Of String, Action(Of Form))(sFormType, Answer))
-        tmrAnswer.Start()
     End Sub
 
     'A message box is noted and answered with the button of that text.
@@ -59,29 +59,30 @@ Module TestHelpers
     End Function
 
     Private Sub tmrAnswer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrAnswer.Tick
-        If Answers.Count = 0 Then
-            tmrAnswer.Stop()
-            Exit Sub
+        'the last modal window is the one that waits
+        Dim frm As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal And f.Visible)
+        If frm Is Nothing Then Exit Sub
+        Dim bMessage As Boolean = frm.GetType().Name = "MessageBoxForm"
+        If bMessage Then
+            Messages.Add(frm.Text & ": " & frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm))
         End If
-        For Each frm As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If frm.Modal And frm.Visible And frm.GetType().Name = Answers.Peek().Key Then
-                If frm.GetType().Name = "MessageBoxForm" Then
-                    Messages.Add(frm.Text & ": " & frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm))
-                End If
-                Answers.Dequeue().Value.Invoke(frm)
-                Exit For
-            End If
-        Next
+        If Answers.Count > 0 AndAlso frm.GetType().Name = Answers.Peek().Key Then
+            Answers.Dequeue().Value.Invoke(frm)
+        ElseIf bMessage Then
+            'a message no test waits for: noted and closed, so that the test fails rather than waits
+            frm.Controls.OfType(Of Button)().First().PerformClick()
+        End If
     End Sub
 
     'The viewer's text, then Close.
-    Public Function fcnConvert(ByVal frm As Form1) As String
+    Public Function fcnConvert(ByVal frm As Form1, Optional ByVal Start As Action = Nothing) As String
         Dim sShown As String = Nothing
         subAnswer("frmViewOutput", Sub(f)
                                        sShown = CType(f, frmViewOutput).tbOutput.Text
                                        CType(f, frmViewOutput).btnClose.PerformClick()
                                    End Sub)
-        frm.btnConvertFile.PerformClick()
+        If Start Is Nothing Then frm.btnConvertFile.PerformClick() Else Start()
+        Answers.Clear()
         Return sShown
     End Function
 
