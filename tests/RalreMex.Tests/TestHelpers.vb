@@ -10,7 +10,8 @@ Module TestHelpers
 
     Public sDataFolder As String
     Public Messages As New List(Of String)
-    Private Answers As New Queue(Of KeyValuePair(Of String, Action(Of Form)))
+    Private Answers As New List(Of KeyValuePair(Of String, Action(Of Form)))
+    Private Answered As New HashSet(Of Form)
     Private WithEvents tmrAnswer As New Timer With {.Interval = 100}
 
     'A first start: no saved settings, no format or units file, an empty data folder.
@@ -46,7 +47,7 @@ Module TestHelpers
 
     'The next modal window of this type gets this answer.
     Public Sub subAnswer(ByVal sFormType As String, ByVal Answer As Action(Of Form))
-        Answers.Enqueue(New KeyValuePair(Of String, Action(Of Form))(sFormType, Answer))
+        Answers.Add(New KeyValuePair(Of String, Action(Of Form))(sFormType, Answer))
     End Sub
 
     'A message box is noted and answered with the button of that text.
@@ -61,16 +62,28 @@ Module TestHelpers
     Private Sub tmrAnswer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrAnswer.Tick
         'the last modal window is the one that waits
         Dim frm As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal And f.Visible)
-        If frm Is Nothing Then Exit Sub
+        If frm Is Nothing OrElse Answered.Contains(frm) Then Exit Sub
         Dim bMessage As Boolean = frm.GetType().Name = "MessageBoxForm"
         If bMessage Then
             Messages.Add(frm.Text & ": " & frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm))
         End If
-        If Answers.Count > 0 AndAlso frm.GetType().Name = Answers.Peek().Key Then
-            Answers.Dequeue().Value.Invoke(frm)
+        'the first answer given for this kind of window, run after the tick, so that the timer
+        'can answer a window that the answer opens
+        Dim iAnswer As Integer = Answers.FindIndex(Function(a) a.Key = frm.GetType().Name)
+        Dim Answer As Action(Of Form) = Nothing
+        If iAnswer >= 0 Then
+            Answer = Answers(iAnswer).Value
+            Answers.RemoveAt(iAnswer)
         ElseIf bMessage Then
             'a message no test waits for: noted and closed, so that the test fails rather than waits
-            frm.Controls.OfType(Of Button)().First().PerformClick()
+            Answer = Sub(f) f.Controls.OfType(Of Button)().First().PerformClick()
+        End If
+        If Answer IsNot Nothing Then
+            Answered.Add(frm)
+            frm.BeginInvoke(New Action(Sub()
+                                           Answer(frm)
+                                           Answered.Remove(frm)
+                                       End Sub))
         End If
     End Sub
 
