@@ -108,6 +108,11 @@ Public Class ConvertTests
         subAnswerMessage("Yes")
         fcnConvert(frm)
         Assert.Equal({"Type,ident,y_proj,x_proj,Comment,altitude", "WAYPOINT,7,5000000.500,400000.250,""Fence corner"",250.500"}, fcnOutputLines())
+
+        frm.cbHeaderRowOutputFile.Checked = False
+        subAnswerMessage("Yes")
+        fcnConvert(frm)
+        Assert.Equal({"WAYPOINT,7,5000000.500,400000.250,""Fence corner"",250.500"}, fcnOutputLines())
         frm.Dispose()
     End Sub
 

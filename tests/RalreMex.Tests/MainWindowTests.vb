@@ -50,7 +50,10 @@ Public Class MainWindowTests
         Assert.Equal("Meters", frm.cbXYUnitsInputFile.Text)
         Assert.Equal("International Feet", frm.cbElevUnitsInputFile.Text)
         Assert.True(frm.cbHeaderRowInputFile.Checked)
+        'picked in the open list: the defaults follow when it closes
+        frm.cbFileFormatInputFile.DroppedDown = True
         subChoose(frm.cbFileFormatInputFile, "PNEZD:")
+        frm.cbFileFormatInputFile.DroppedDown = False
         Assert.Equal("International Feet", frm.cbXYUnitsInputFile.Text)
         Assert.False(frm.cbHeaderRowInputFile.Checked)
         frm.Dispose()

@@ -74,9 +74,10 @@ Module TestHelpers
         If iAnswer >= 0 Then
             Answer = Answers(iAnswer).Value
             Answers.RemoveAt(iAnswer)
-        ElseIf bMessage Then
-            'a message no test waits for: noted and closed, so that the test fails rather than waits
-            Answer = Sub(f) f.Controls.OfType(Of Button)().First().PerformClick()
+        ElseIf bMessage Or frm.GetType().Name = "ThreadExceptionDialog" Then
+            'a message or error no test waits for: closed, so that the test fails rather than waits
+            Messages.Add(frm.Text)
+            Answer = Sub(f) f.Close()
         End If
         If Answer IsNot Nothing Then
             Answered.Add(frm)
