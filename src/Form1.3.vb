@@ -505,7 +505,7 @@ NextrecordOut:
     ''' </summary>
     Public Sub subConvertFile()
         Dim sFormatInput, sFormatOutput, sLettersInput, sLettersOutput As String
-        Dim sCodeInput, sDelimiterTypeInput, sOutputText As String
+        Dim sCodeInput, sDelimiterTypeInput, sOutputText, sMessage As String
         Dim arrLettersInput, arrLettersOutput, arrColWidths, arrOutputWidths As Array
         Dim arrAllColumns, arrInput, arrOutput, arrElevComment, arrValidLines As Array
         Dim iElevCol, iCommentCol, r, c As Integer
@@ -562,9 +562,9 @@ NextrecordOut:
             If sDelimitedCodeOutput = "" Then Exit Sub
             arrLettersOutput = fcnConvertStringToArray(sLettersOutput)
             If fcnCheckInputOutputFormats(arrLettersInput, arrLettersOutput) = False Then
-                sFormatOutput = "The output format has a format letter that is not part" & Chr(13)
-                sFormatOutput = sFormatOutput & "of the input format.  Select another output format."
-                MessageBox.Show(sFormatOutput, "Format Error", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                sMessage = "The output format has a format letter that is not part" & Chr(13)
+                sMessage = sMessage & "of the input format.  Select another output format."
+                MessageBox.Show(sMessage, "Format Error", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
             arrOutput = fcnFormatCodeOutputFile(fcnCreateOutputFormatCodeArray(arrLettersInput, arrLettersOutput), arrInput)
