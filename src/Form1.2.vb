@@ -505,6 +505,7 @@ Partial Public Class Form1
             End If
 
         Catch smarty As Exception
+            MessageBox.Show(smarty.ToString(), "Error 01", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Try
                 ' If Dispose or ExitThread throws, the form is only hidden.
                 Me.Dispose()
@@ -514,6 +515,7 @@ Partial Public Class Form1
                 Call Me.Hide()
 
             End Try
+            Exit Sub
 
         End Try
 

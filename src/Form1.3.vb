@@ -79,6 +79,7 @@ Partial Public Class Form1
                 End If
                 sStringLine = filePELVILIAFormat.ReadLine()
             Loop Until sStringLine Is Nothing
+            filePELVILIAFormat.Close()
 
         Catch expError As Exception
 
@@ -383,6 +384,7 @@ NextrecordOut:
             'Read next record
             sStringLine = filePELVILIAFormat.ReadLine
         Loop
+        filePELVILIAFormat.Close()
 
     End Sub
 
@@ -406,7 +408,8 @@ NextrecordOut:
 
         Do Until sStringLine Is Nothing
             cUnits = Mid(sStringLine, 1, 1)
-            iAsciiUnits = Asc(cUnits)
+            iAsciiUnits = 0
+            If cUnits <> "" Then iAsciiUnits = Asc(cUnits)
             If iAsciiUnits = 34 Then
                 LenRecord = Len(sStringLine)
                 For i = 2 To LenRecord

@@ -871,8 +871,8 @@ ContinueReading:
         iNoOfLinesInConvFile = fcnNoOfLinesInFile(sFileName)
         ' One row per line of the units file, with column 0 the unit name and column 1 the factor.
         Dim arrFileConvFactor(iNoOfLinesInConvFile - 1, 1) As String
+        Dim reader As StreamReader
         Try
-            Dim reader As StreamReader
             reader = New StreamReader(sFileName)
             Do
                 ' Rows advance only after the factor column is stored. If the file holds more
@@ -892,6 +892,7 @@ ContinueReading:
             reader.Close()
         Catch exErr As Exception
             MsgBox(exErr.ToString, MsgBoxStyle.Information, "Error01")
+            If Not reader Is Nothing Then reader.Close()
         End Try
         Return arrFileConvFactor
     End Function

@@ -134,7 +134,7 @@ Partial Public Class Form1
         Exit Function
       End If
     Next i
-    fcnTrimString = Text
+    fcnTrimString = sTemp
   End Function
 
   Public Function arrConvert _
@@ -559,6 +559,7 @@ Partial Public Class Form1
                           MessageBoxButtons.OK, _
                           MessageBoxIcon.Information)
         bTerminateRun = True
+        srReader.Close()
         Return Nothing
       End If
 
@@ -609,6 +610,8 @@ Partial Public Class Form1
     srReader.Close()
   Catch ex As Exception
     MsgBox(ex.ToString, 64, "Error01")
+    If Not srReader Is Nothing Then srReader.Close()
+    bTerminateRun = True
   End Try
 
   arrReducedInputFile = fcnTrimArray(FormatLetters, arrOutputFile)

@@ -119,6 +119,8 @@ Partial Public Class Form1
 
             Catch exc As Exception
                 MsgBox(exc.ToString, MsgBoxStyle.Information, "Error01")
+                bTerminateRun = True
+                Return Nothing
             End Try
 
             StartPosArrayList = New ArrayList()
@@ -153,6 +155,8 @@ Partial Public Class Form1
                 sMessage = "Incorrect format."
                 MessageBox.Show(sMessage, "Format Error", _
                     MessageBoxButtons.OK, MessageBoxIcon.Information)
+                bTerminateRun = True
+                Return Nothing
             End Try
 
             Dim LettersArr As Array
@@ -165,7 +169,7 @@ Partial Public Class Form1
             'column when converting to another format, such as a spreadsheet.
             For i = 0 To FieldsArrayList.Count - 1
                 LettersArr = FieldsArrayList.Item(i)
-                ColumnString = fcnConvertArrayToString(LettersArr)
+                ColumnString = fcnConvertArrayToString1(fcnReturnValidLetters(LettersArr, 0))
                 NumberOfQty = fcnNumberOfFileColumns(ColumnString, False)
                 ' Because of >=, a tie lets the later layout supply the headers. k starts at 0, so
                 ' the first layout is always taken at least.
@@ -216,16 +220,16 @@ Partial Public Class Form1
                         ' InStr gives the 1-based place of this letter among the longest layout's
                         ' letters, so subtracting 1 gives its 0-based column in Contents. Example:
                         ' longest letters "PNEZD" and this layout's "ND" give columns 1 and 4. A
-                        ' letter missing from the longest layout gives -1, and a repeated letter
-                        ' always maps to its first place.
+                        ' letter missing from the longest layout gives -1 and is not copied, and a
+                        ' repeated letter always maps to its first place.
                         StartingPositionArray.SetValue(iLetterLocation - 1, j)
                     Next
                     StartingPositionArrList.Add(StartingPositionArray)
                 End If
             Next
 
-            ' There is one row per data line collected above and one column per field of the
-            ' longest layout. Cells that no field fills stay Nothing until they are replaced with
+            ' There is one row per data line collected above and one column per P, N, E, Z or D
+            ' field of the longest layout. Cells that no field fills stay Nothing until they are replaced with
             ' "0" below.
             Dim Contents(HeaderRow.Length - 1, k - 1), sTarget, sColumnString As String
             Dim XYHolder, XPositionHolder As Array
@@ -275,7 +279,7 @@ Partial Public Class Form1
                         ' XPositionHolder, so the two stay in step only while both skip the same
                         ' letters.
                         iHolder = Convert.ToInt32(XPositionHolder.GetValue(iPosition)) 'Store value and location
-                        Contents.SetValue(sExtract, i, iHolder)
+                        If iHolder >= 0 Then Contents.SetValue(sExtract, i, iHolder)
                         iPosition = iPosition + 1
                     End If
                 Next
@@ -848,10 +852,10 @@ Partial Public Class Form1
         EndOfStringLen = Len(LongString)
         SearchLen = Len(SearchString)
 
-        ' Zero searches returns "". An empty EndMarker returns everything after SearchString.
-        ' Otherwise the text runs up to the Nth EndMarker, and "" comes back when fewer than N are
-        ' found.
-        If NumberOfEndMarkerSearches = 0 Then
+        ' Zero searches, or a SearchString that does not occur, returns "". An empty EndMarker
+        ' returns everything after SearchString. Otherwise the text runs up to the Nth EndMarker,
+        ' and "" comes back when fewer than N are found.
+        If NumberOfEndMarkerSearches = 0 Or FromStringStart = 0 Then
             Return ""
         ElseIf EndMarker = "" Then
             AnEndMarker = Mid(LongString, FromStringStart + SearchLen, EndOfStringLen)

@@ -111,7 +111,7 @@ GetNextLine:
                 ' --- Return if reading to end of line
                 If EndCharacter = "" Then
                     rdFile.Close()
-                    strAnswer = Mid(Line, lngFoundPos + SearchLen, lnglineLen - lngFoundPos - SearchLen)
+                    strAnswer = Mid(Line, lngFoundPos + SearchLen, lnglineLen - lngFoundPos - SearchLen + 1)
                     Return strAnswer
                 End If
 
@@ -173,7 +173,7 @@ GetNextLine:
                     Return Line
                 End If
                 rdFile.Close()
-                strAnswer = Mid(Line, lngFoundPos + SearchLen, lnglineLen - lngFoundPos - SearchLen)
+                strAnswer = Mid(Line, lngFoundPos + SearchLen, lnglineLen - lngFoundPos - SearchLen + 1)
                 Return strAnswer
             End If
         End If
@@ -301,8 +301,8 @@ GetNextLine:
                 ' Only a plain Esc with no modifiers reaches the action below.
                 If keyData = Keys.Escape Then
                     If TypeOf TopLevelControl Is Form Then
-                        If CType(TopLevelControl, Form).AcceptButton IsNot Nothing Then
-                            CType(TopLevelControl, Form).AcceptButton.PerformClick()
+                        If CType(TopLevelControl, Form).CancelButton IsNot Nothing Then
+                            CType(TopLevelControl, Form).CancelButton.PerformClick()
                         End If
                     End If
                     subEscPressed()
@@ -500,7 +500,7 @@ GetNextLine:
 
         tTime2 = Now
         tmDblDiff = 5.1
-        dReturnKeyTime = tTime2.Hour * 3600 + tTime2.Minute * 60 + tTime2.Second + (tTime.Millisecond + tmDblDiff) / 1000
+        dReturnKeyTime = tTime2.Hour * 3600 + tTime2.Minute * 60 + tTime2.Second + (tTime2.Millisecond + tmDblDiff) / 1000
 
     End Sub
 

@@ -251,7 +251,7 @@ Public Class TextHelpers
                 For Ctr2 = (Ctr1 + 1) To LenLongString
                     [Char] = Mid(LongString, Ctr2, 1)
                     If [Char] = EndChar Then
-                        NewString = Mid(LongString, Ctr1, Ctr2 - Ctr1 - 1)
+                        NewString = Mid(LongString, Ctr1, Ctr2 - Ctr1)
                         Return NewString
                     End If
                 Next
@@ -464,18 +464,19 @@ Public Class TextHelpers
         Dim SearchPos As Integer
         Dim Line As String
 
-        Dim fileReader As System.IO.StreamReader = New StreamReader(FileName)
-        Do
-            Line = fileReader.ReadLine()
-            ' At end of file ReadLine gives Nothing, which InStr treats as an empty string, so the
-            ' last pass finds nothing and the Until test ends the loop. Blank lines never match,
-            ' even for an empty SearchString.
-            SearchPos = InStr(Line, SearchString)
-            If SearchPos > 0 Then
-                Return Line
-            End If
-        Loop Until Line Is Nothing
-        fileReader.Close()
+        Using fileReader As System.IO.StreamReader = New StreamReader(FileName)
+            Do
+                Line = fileReader.ReadLine()
+                ' At end of file ReadLine gives Nothing, which InStr treats as an empty string, so the
+                ' last pass finds nothing and the Until test ends the loop. Blank lines never match,
+                ' even for an empty SearchString.
+                SearchPos = InStr(Line, SearchString)
+                If SearchPos > 0 Then
+                    Return Line
+                End If
+            Loop Until Line Is Nothing
+            fileReader.Close()
+        End Using
         Return ""
     End Function
     '*************************************************************
@@ -494,22 +495,23 @@ Public Class TextHelpers
         Dim SearchPos As Integer
         Dim Line As String
 
-        Dim fileReader As System.IO.StreamReader = New StreamReader(FileName)
-        Do
-            Line = fileReader.ReadLine()
-            SearchPos = InStr(Line, SearchString)
-            If SearchPos > 0 Then
-                ' With no initializer, MatchNo is not reset on each pass and counts matches across
-                ' the whole file; adding "= 0" would leave only LineMatchNo 1 reachable. A
-                ' LineMatchNo of 0 or beyond the match count returns "".
-                Dim MatchNo As Integer
-                MatchNo += 1
-                If LineMatchNo = MatchNo Then
-                    Return Line
+        Using fileReader As System.IO.StreamReader = New StreamReader(FileName)
+            Do
+                Line = fileReader.ReadLine()
+                SearchPos = InStr(Line, SearchString)
+                If SearchPos > 0 Then
+                    ' With no initializer, MatchNo is not reset on each pass and counts matches across
+                    ' the whole file; adding "= 0" would leave only LineMatchNo 1 reachable. A
+                    ' LineMatchNo of 0 or beyond the match count returns "".
+                    Dim MatchNo As Integer
+                    MatchNo += 1
+                    If LineMatchNo = MatchNo Then
+                        Return Line
+                    End If
                 End If
-            End If
-        Loop Until Line Is Nothing
-        fileReader.Close()
+            Loop Until Line Is Nothing
+            fileReader.Close()
+        End Using
         Return ""
     End Function
     '*************************************************************
@@ -627,7 +629,7 @@ Public Class TextHelpers
 
         ' The result has one more column than MyArray2D, with MyArray1D in column 0. Rows come
         ' from MyArray1D, so MyArray2D needs at least as many rows. Example: 5 items beside a 5 by
-        ' 3 table give a 5 by 4 result.
+        ' 3 table give a 5 by 4 result. Only rows StartRow to EndRow are filled.
         Dim Cols As Integer = CType((MyArray2D.Length / (MyArray2D.GetUpperBound(0) + 1)), Integer) + 1
         Dim Rows As Integer = (MyArray1D.GetUpperBound(0) + 1)
 
@@ -636,7 +638,7 @@ Public Class TextHelpers
 
         ' Fill the first array
         Dim ctr, ctrX, ctrY, ctrX2 As Integer
-        For ctr = 0 To Rows - 1 ' RowItr =0, less than no of rows, Increase by 1 row
+        For ctr = StartRow To Math.Min(EndRow, Rows - 1) ' RowItr =StartRow, up to EndRow, Increase by 1 row
             ' Place record in first column
             NewArray.SetValue(MyArray1D.GetValue(ctr), ctr, 0)
             ' Place each row data in new columns

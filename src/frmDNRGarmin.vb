@@ -46,9 +46,12 @@ Public Class frmDNRGarmin
         Dim oRegistry As clsRegistry
 
         m_HIFlag = tbHIFlag.Text
-        ' Convert.ToInt32 throws on empty or non-numeric text, so nothing below runs and the
-        ' registry keeps its old values.
-        m_iDivideElevField = Convert.ToInt32(cbDivide.Text)
+        ' Empty or non-numeric text is refused and the form stays open, so the registry keeps
+        ' its old values.
+        If Not Integer.TryParse(cbDivide.Text, m_iDivideElevField) Then
+            MessageBox.Show("The elevation field must be divided by a whole number.", "Invalid Entry", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
+        End If
 
         oRegistry = New clsRegistry
 

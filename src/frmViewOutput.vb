@@ -242,9 +242,9 @@ Public Class frmViewOutput
             Me.Width = iMinFormWidth
         ElseIf iWidth > iMinFormWidth Then
             Me.Enabled = True
-            Timer1.Stop()
+            Timer2.Stop()
         End If
-        btnXL.Width = Convert.ToInt32(iWidth / 3) - 11
+        btnXL.Width = Convert.ToInt32(Me.Width / 3) - 11
         btnWordPad.Width = btnXL.Width
         btnClose.Width = btnXL.Width
         btnClose.Left = Me.Width - btnClose.Width - 15
@@ -530,8 +530,8 @@ Public Class frmViewOutput
                 ' function and returns False by default.
                 If keyData = Keys.Escape Then
                     If TypeOf TopLevelControl Is Form Then
-                        If (CType(TopLevelControl, Form).AcceptButton) IsNot Nothing Then
-                            CType(TopLevelControl, Form).AcceptButton.PerformClick()
+                        If (CType(TopLevelControl, Form).CancelButton) IsNot Nothing Then
+                            CType(TopLevelControl, Form).CancelButton.PerformClick()
                         End If
                     End If
                     ' Escape closes without storing position and size, unlike the Close button.

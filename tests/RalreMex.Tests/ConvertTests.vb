@@ -91,6 +91,18 @@ Public Class ConvertTests
         fcnConvert(frm)
         Assert.Equal({"1,5000.000,1000.000,100.000,""Fence corner"""}, fcnOutputLines())
         Assert.True(File.Exists(Path.Combine(Application.StartupPath, sSpecialFormatFileName)))
+
+        'an edited layout file: the longest layout has a field of another letter, a shorter one a
+        'letter that the longest lacks
+        File.WriteAllText(Path.Combine(Application.StartupPath, sSpecialFormatFileName),
+                          """SDR2X: POS 02 Records"",""FixedWidth:_,P,Z"",""_.4,P.4,Z.10""" & vbLf &
+                          """SDR2X: POS 08 Records"",""FixedWidth:_,P,N,E,X,D"",""_.4,P.4,N.10,E.10,X.2,D.16""" & vbLf)
+        frm.tbInputFile.Text = fcnDataFile("input.txt", "00NMSDR20 V03-05.01" & vbLf & "02KI" & "2".PadLeft(4) & "101.500".PadLeft(10) & vbLf &
+                                           sRecord.Remove(28, 10).Insert(28, "XX") & vbLf)
+        subChoose(frm.cbFileFormatOutputFile, "PNED:")
+        File.Delete(frm.tbOutputFile.Text)
+        fcnConvert(frm)
+        Assert.Equal({"2,0.000,0.000,""0""", "1,5000.000,1000.000,""Fence corner"""}, fcnOutputLines())
         frm.Dispose()
     End Sub
 

@@ -47,12 +47,21 @@ Public Class DNRGarminTests
     <Fact>
     Public Sub ToolsSettings_SurviveExitAndANewStart()
         Dim frm As Form1 = fcnStartForm()
+        subAnswerMessage()
         subAnswer("frmDNRGarmin", Sub(f)
-                                      CType(f, frmDNRGarmin).tbHIFlag.Text = "HI,IH"
-                                      CType(f, frmDNRGarmin).cbDivide.Text = "100"
-                                      CType(f, frmDNRGarmin).btnOK.PerformClick()
+                                      Dim frmDNR As frmDNRGarmin = CType(f, frmDNRGarmin)
+                                      'a divide factor that is not a whole number is refused first
+                                      frmDNR.cbDivide.Text = "abc"
+                                      Try
+                                          frmDNR.btnOK.PerformClick()
+                                      Finally
+                                          frmDNR.tbHIFlag.Text = "HI,IH"
+                                          frmDNR.cbDivide.Text = "100"
+                                          frmDNR.btnOK.PerformClick()
+                                      End Try
                                   End Sub)
         frm.mnuDNRGarmin.PerformClick()
+        Assert.Equal({"Invalid Entry: The elevation field must be divided by a whole number."}, Messages)
         frm.mnuApplyAdjustments.PerformClick()
         frm.btnExit.PerformClick()
         Application.DoEvents()
