@@ -229,8 +229,8 @@ Partial Public Class Form1
             Next
 
             ' There is one row per data line collected above and one column per P, N, E, Z or D
-            ' field of the longest layout. Cells that no field fills stay Nothing until they are replaced with
-            ' "0" below.
+            ' field of the longest layout. Cells that no field fills stay Nothing until they are
+            ' replaced with "0" below.
             Dim Contents(HeaderRow.Length - 1, k - 1), sTarget, sColumnString As String
             Dim XYHolder, XPositionHolder As Array
             Dim XHolderCombination, iHolder As Integer

@@ -467,9 +467,9 @@ Public Class TextHelpers
         Using fileReader As System.IO.StreamReader = New StreamReader(FileName)
             Do
                 Line = fileReader.ReadLine()
-                ' At end of file ReadLine gives Nothing, which InStr treats as an empty string, so the
-                ' last pass finds nothing and the Until test ends the loop. Blank lines never match,
-                ' even for an empty SearchString.
+                ' At end of file ReadLine gives Nothing, which InStr treats as an empty string, so
+                ' the last pass finds nothing and the Until test ends the loop. Blank lines never
+                ' match, even for an empty SearchString.
                 SearchPos = InStr(Line, SearchString)
                 If SearchPos > 0 Then
                     Return Line
@@ -500,9 +500,9 @@ Public Class TextHelpers
                 Line = fileReader.ReadLine()
                 SearchPos = InStr(Line, SearchString)
                 If SearchPos > 0 Then
-                    ' With no initializer, MatchNo is not reset on each pass and counts matches across
-                    ' the whole file; adding "= 0" would leave only LineMatchNo 1 reachable. A
-                    ' LineMatchNo of 0 or beyond the match count returns "".
+                    ' With no initializer, MatchNo is not reset on each pass and counts matches
+                    ' across the whole file; adding "= 0" would leave only LineMatchNo 1 reachable.
+                    ' A LineMatchNo of 0 or beyond the match count returns "".
                     Dim MatchNo As Integer
                     MatchNo += 1
                     If LineMatchNo = MatchNo Then
