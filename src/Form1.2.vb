@@ -175,9 +175,9 @@ Partial Public Class Form1
         '
         'tbInputFile
         '
-        Me.tbInputFile.Location = New System.Drawing.Point(11, iMinHI)
+        Me.tbInputFile.Location = New System.Drawing.Point(11, 20)
         Me.tbInputFile.Name = "tbInputFile"
-        Me.tbInputFile.Size = New System.Drawing.Size(313, iMinHI)
+        Me.tbInputFile.Size = New System.Drawing.Size(313, 20)
         Me.tbInputFile.TabIndex = 100
         Me.tbInputFile.Text = "File.txt"
         '
@@ -310,9 +310,9 @@ Partial Public Class Form1
         '
         'tbOutputFile
         '
-        Me.tbOutputFile.Location = New System.Drawing.Point(11, iMinHI)
+        Me.tbOutputFile.Location = New System.Drawing.Point(11, 20)
         Me.tbOutputFile.Name = "tbOutputFile"
-        Me.tbOutputFile.Size = New System.Drawing.Size(313, iMinHI)
+        Me.tbOutputFile.Size = New System.Drawing.Size(313, 20)
         Me.tbOutputFile.TabIndex = 106
         Me.tbOutputFile.Text = "File.txt"
         '
