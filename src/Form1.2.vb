@@ -409,9 +409,9 @@ Partial Public Class Form1
                 sMsg = sMsg & "Save 'PELVILIA File Conversion.exe' at a different drive or folder location."
                 MessageBox.Show(sMsg, "File Location Invalid", MessageBoxButtons.OK, MessageBoxIcon.Warning)
 
-            Catch smarty As Exception
+            Catch ex As Exception
                 Dim sMsg As String = "An error occured while trying to Save the program at a different location."
-                MessageBox.Show(smarty.ToString(), "Error 01", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                MessageBox.Show(ex.ToString(), "Error 01", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End Try
 
             ' Both data files are looked for in the folder saved from the last session.
@@ -493,7 +493,7 @@ Partial Public Class Form1
             sOutStringFormat = cbFileFormatOutputFile.Text
 
             'checks if the string contains the fixed width marker
-            sOutFormatType = _converter.fcnInStringB(sOutStringFormat, "_FW:")
+            sOutFormatType = objTextHelpers.fcnInStringB(sOutStringFormat, "_FW:")
 
             'to check if the string tests true
             If sOutFormatType = True Then
@@ -504,14 +504,14 @@ Partial Public Class Form1
                 cbDelimiter.Enabled = True
             End If
 
-        Catch smarty As Exception
-            MessageBox.Show(smarty.ToString(), "Error 01", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        Catch ex As Exception
+            MessageBox.Show(ex.ToString(), "Error 01", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Try
                 ' If Dispose or ExitThread throws, the form is only hidden.
                 Me.Dispose()
 
                 Application.ExitThread()
-            Catch fool As Exception
+            Catch ex2 As Exception
                 Call Me.Hide()
 
             End Try
@@ -579,7 +579,7 @@ Partial Public Class Form1
             sOutStringFormat = Me.cbFileFormatOutputFile.Text
 
             'checks if the string contains the fixed width marker
-            sOutFormatType = _converter.fcnInStringB(sOutStringFormat, "_FW:")
+            sOutFormatType = objTextHelpers.fcnInStringB(sOutStringFormat, "_FW:")
 
             'to check if the string tests true
             If sOutFormatType = True Then
@@ -610,7 +610,7 @@ Partial Public Class Form1
 
             sOutStringFormat = Me.cbFileFormatOutputFile.Text
             'checks if the string contains the fixed width marker
-            sOutFormatType = _converter.fcnInStringB(sOutStringFormat, "_FW:")
+            sOutFormatType = objTextHelpers.fcnInStringB(sOutStringFormat, "_FW:")
 
             'to check if the string tests true
             If sOutFormatType = True Then

@@ -354,7 +354,7 @@ Partial Public Class Form1
             iDNRGarmin = InStr(sStringLine, "DNRGarmin")
             ' Set from the "OutputDNRGarmin" marker. A line with this marker also contains
             ' "DNRGarmin", so iDNRGarmin is positive for it as well.
-            bSpecialDNRGarmin = _converter.fcnInStringB(sStringLine, "OutputDNRGarmin")
+            bSpecialDNRGarmin = objTextHelpers.fcnInStringB(sStringLine, "OutputDNRGarmin")
 
             'Determine if the 1st section begins with the term SpecialFormat:
             If iSpecialFormat > 0 Then
@@ -574,9 +574,9 @@ NextrecordOut:
             If bTerminateRun Then Exit Sub
 
             'DNRGarmin input: the elevation and comment are taken again from all the columns
-            If _converter.fcnInStringB(sFormatInput, sDNRGarmin) Then
+            If objTextHelpers.fcnInStringB(sFormatInput, sDNRGarmin) Then
                 arrElevComment = fcnExtractElev_Comment_Field_DNRGarmin(arrAllColumns, sLettersInput)
-                If mnuApplyAdjustments.Checked And _converter.fcnInStringB(sLettersInput, "Z") Then
+                If mnuApplyAdjustments.Checked And objTextHelpers.fcnInStringB(sLettersInput, "Z") Then
                     subApplyDNRGarminAdjustments(arrElevComment)
                     If bTerminateRun Then Exit Sub
                 End If
@@ -592,7 +592,7 @@ NextrecordOut:
             arrOutput = arrConvert(arrOutput, fcnConversionByLetters(fcnConversionFormula(arrOutput, arrLettersOutput), arrLettersOutput), arrLettersOutput)
             If bTerminateRun Then Exit Sub
             arrOutput = fcnGenerateHeaderRow(arrOutput, arrLettersInput, arrLettersOutput)
-            If _converter.fcnInStringB(sFormatOutput, sDNRGarminOutputFlag) Then
+            If objTextHelpers.fcnInStringB(sFormatOutput, sDNRGarminOutputFlag) Then
                 arrOutput = fcnAddColumnToArray(arrOutput, "WAYPOINT")
             End If
 

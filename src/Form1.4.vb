@@ -521,7 +521,7 @@ fcnCombineArrays_Skip:
                     ' When OutputFormat contains "DNRGarmin: Type", column 0 is the added type
                     ' column and the last column has no format letter. Data column n then takes
                     ' format letter n - 1. Otherwise column n takes letter n directly.
-                    bBooleanResult = _converter.fcnInStringB(OutputFormat, "DNRGarmin: Type")
+                    bBooleanResult = objTextHelpers.fcnInStringB(OutputFormat, "DNRGarmin: Type")
                     sCurrentFormatLetter = ""
                     If bBooleanResult = True Then
                         If iColCnt = iNoOfColumns - 1 Then
@@ -664,9 +664,9 @@ fcnGenerateOutputFileFatal:
     End Function
 
     Public Function fcnCheckDelimited_FW(ByVal Format As String, ByVal FileName As String) As String
-        Dim Type As String = _converter.fcnInStringFile(FileName, Format)
-        Type = _converter.fcnInStringChar(Type, Chr(34), 3, ":", 1)
-        Type = _converter.fcnCleanString(Type, Chr(34))
+        Dim Type As String = objTextHelpers.fcnInStringFile(FileName, Format)
+        Type = objTextHelpers.fcnInStringChar(Type, Chr(34), 3, ":", 1)
+        Type = objTextHelpers.fcnCleanString(Type, Chr(34))
 
         ' Only the exact words Delimited and FixedWidth are accepted. Anything else shows "Error
         ' 43b" and returns an empty string.

@@ -412,7 +412,7 @@ Partial Public Class Form1
 
       ' Accepted letters mark a used column with "1" and underscores mark a skipped column with
       ' "0", in left-to-right order.
-      If _converter.fcnInStringB("TPNEZD", sChar) = True And sChar <> "," Then
+      If objTextHelpers.fcnInStringB("TPNEZD", sChar) = True And sChar <> "," Then
 
         ReDim Preserve sLetterArray(iCount)
         sLetterArray.SetValue("1", iCount)

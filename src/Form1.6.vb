@@ -734,8 +734,8 @@ Partial Public Class Form1
         Dim LetterValues2 As String
 
         LetterValues = fcnInStringFile(sFullPathFormatFileName, Format, True, 1)
-        LetterValues2 = _converter.fcnInStringChar(LetterValues, ":", 2, Chr(34), 1)
-        LetterValues2 = _converter.fcnCleanString(LetterValues2, ":")
+        LetterValues2 = objTextHelpers.fcnInStringChar(LetterValues, ":", 2, Chr(34), 1)
+        LetterValues2 = objTextHelpers.fcnCleanString(LetterValues2, ":")
 
         Return LetterValues2
     End Function

@@ -504,7 +504,7 @@ GetNextLine:
 
     End Sub
 
-    Private Sub KeyboardMouseForm_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+    Private Sub Form1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         ' With no controls, GetNextControl would always return Nothing and the loop below would
         ' never end.
         If (Controls.Count = 0) Then

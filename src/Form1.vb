@@ -89,9 +89,9 @@ Partial Public Class Form1
     Dim bAboutOKClicked As Boolean
     ''' <summary>
     ''' Field initializers run right after MyBase.New and before InitializeComponent, so the
-    ''' converter already exists if designer-triggered events use it.
+    ''' text helpers already exist if designer-triggered events use them.
     ''' </summary>
-    Dim _converter As New TextHelpers()
+    Dim objTextHelpers As New TextHelpers()
     Dim bValidInputBoxHIElevation As Boolean
     ''' <summary>
     ''' A Double field starts at 0 until a value is assigned.

@@ -21,7 +21,7 @@ Public Class frmDNRGarmin
         End Set
     End Property
 
-    Private Sub frmCompleted_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmDNRGarmin_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         cbDivide.Items.Add("1")
         cbDivide.Items.Add("10")
