@@ -240,8 +240,8 @@ Partial Public Class Form1
         Dim iColumn, iRow, iTotalRows, iTotalColumns, i As Integer
         Dim sString As String
         Dim fileData As System.IO.StreamWriter
-        Dim fileName As String
-        Dim sDelimiter As Integer
+        Dim sMessage As String
+        Dim iDelimiter As Integer
         Dim bReplace As Boolean
         Dim iStartValue As Integer
 
@@ -250,11 +250,11 @@ Partial Public Class Form1
             ' The values are the character codes for comma (44), space (32) and tab (9), turned
             ' back into characters with Chr when each line is built.
             Case "Comma"
-                sDelimiter = 44
+                iDelimiter = 44
             Case "Space"
-                sDelimiter = 32
+                iDelimiter = 32
             Case "Tab"
-                sDelimiter = 9
+                iDelimiter = 9
         End Select
 
         'Resolve if output file aready exists.
@@ -271,14 +271,14 @@ Partial Public Class Form1
                 End If
             End If
         Catch expError As System.IO.IOException
-            fileName = "The output file is currently being used by another process."
-            MessageBox.Show(fileName, "Output File Locked", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            sMessage = "The output file is currently being used by another process."
+            MessageBox.Show(sMessage, "Output File Locked", MessageBoxButtons.OK, MessageBoxIcon.Information)
             bTerminateRun = True
             Exit Sub
         Catch expError As Exception
 
-            fileName = expError.ToString
-            MessageBox.Show(fileName, "Error Writing Output", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            sMessage = expError.ToString
+            MessageBox.Show(sMessage, "Error Writing Output", MessageBoxButtons.OK, MessageBoxIcon.Information)
             bTerminateRun = True
             Exit Sub
         End Try
@@ -303,7 +303,7 @@ Partial Public Class Form1
                 For iColumn = 0 To iTotalColumns - 1
                     sString = sString & System.Convert.ToString(arrOutputFile.GetValue(iRow, iColumn))
                     If iColumn <> iTotalColumns - 1 Then
-                        If Delimiter <> "" Then sString = sString & Chr(sDelimiter)
+                        If Delimiter <> "" Then sString = sString & Chr(iDelimiter)
                     End If
                 Next
 

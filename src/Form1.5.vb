@@ -13,7 +13,7 @@ Partial Public Class Form1
     Dim i, No_of_rows, m As Integer
     Dim sXYUnitsInputFile, sElevUnitsInputFile As String
     Dim sXYUnitsOutputFile, sElevUnitsOutputFile As String
-    Dim sXYFileConversion, sZFileConversion As Double
+    Dim dXYFileConversion, dZFileConversion As Double
     Dim decInputXYFactor, decInputZFactor As Decimal
     Dim decOutputXYFactor, decOutputZFactor As Decimal
     '
@@ -58,8 +58,8 @@ Partial Public Class Form1
     ' The factor is output over input. An input factor of 1 with an output factor of 3.28
     ' multiplies values by 3.28. An input unit that matches no row leaves its factor 0, and
     ' Decimal.Divide then throws DivideByZeroException.
-    sXYFileConversion = Decimal.Divide(decOutputXYFactor, decInputXYFactor)
-    sZFileConversion = Decimal.Divide(decOutputZFactor, decInputZFactor)
+    dXYFileConversion = Decimal.Divide(decOutputXYFactor, decInputXYFactor)
+    dZFileConversion = Decimal.Divide(decOutputZFactor, decInputZFactor)
     '
     ' Finally define conversion factor for each column code letter in the output file.
     '
@@ -68,9 +68,9 @@ Partial Public Class Form1
       sCurrRowLetterCode = Convert.ToString(LetterCodes.GetValue(i))
       'Convert to output file factor
       If sCurrRowLetterCode = "N" Or sCurrRowLetterCode = "E" Then
-        LetterConversionArray.SetValue(Convert.ToDecimal(sXYFileConversion), i)
+        LetterConversionArray.SetValue(Convert.ToDecimal(dXYFileConversion), i)
       ElseIf sCurrRowLetterCode = "Z" Then
-        LetterConversionArray.SetValue(Convert.ToDecimal(sZFileConversion), i)
+        LetterConversionArray.SetValue(Convert.ToDecimal(dZFileConversion), i)
       Else
         LetterConversionArray.SetValue(Convert.ToDecimal(1), i)
       End If
@@ -213,19 +213,19 @@ Partial Public Class Form1
                                            ByVal Format As String) As String
 
     Try
-      Dim iDataCell As Decimal
+      Dim decDataCell As Decimal
       Dim iNoOfDecPlaces As Integer
 
-      iDataCell = Convert.ToDecimal(Number)
+      decDataCell = Convert.ToDecimal(Number)
       iNoOfDecPlaces = fcnDetermineNoOfDecimalPlaces(Format)
       ' Math.Round on a Decimal rounds a midpoint to the even digit, so 2.345 at two places gives
       ' 2.34 and 2.355 gives 2.36.
-      iDataCell = Math.Round(iDataCell, iNoOfDecPlaces)
+      decDataCell = Math.Round(decDataCell, iNoOfDecPlaces)
 
       Dim sTemp As String
       ' Formatting may drop trailing zeros depending on the format, so the result is padded back
       ' to iNoOfDecPlaces.
-      sTemp = Strings.Format(iDataCell, Format)
+      sTemp = Strings.Format(decDataCell, Format)
       fcnConvertStringToNumber = fcnCheckDecimalPlaces(sTemp, iNoOfDecPlaces)
 
     Catch ex As Exception

@@ -76,7 +76,7 @@ Public Class frmDNRGarmin
 
         Dim arrHIFlag() As String
 
-        Dim sLoop As Integer
+        Dim iLoop As Integer
         Dim iCount As Integer
         Dim iArraySize As Integer
         Dim sChar As String
@@ -88,12 +88,12 @@ Public Class frmDNRGarmin
         iArraySize = -1
         iStartPosition = 1
 
-        For sLoop = 1 To iCount
-            sChar = Mid$(ValidFlags, sLoop, 1)
+        For iLoop = 1 To iCount
+            sChar = Mid$(ValidFlags, iLoop, 1)
             ' A separator ends the piece that began at iStartPosition. Back-to-back separators
             ' yield an empty piece, which is skipped.
             If sChar = " " Or sChar = "," Then
-                sHIFlag = Mid(ValidFlags, iStartPosition, sLoop - iStartPosition)
+                sHIFlag = Mid(ValidFlags, iStartPosition, iLoop - iStartPosition)
                 If sHIFlag = "" Then
                     'don't do anything
                 Else
@@ -101,8 +101,8 @@ Public Class frmDNRGarmin
                     ReDim Preserve arrHIFlag(iArraySize)
                     arrHIFlag.SetValue(sHIFlag, iArraySize)
                 End If
-                iStartPosition = sLoop + 1
-            ElseIf sLoop = iCount Then
+                iStartPosition = iLoop + 1
+            ElseIf iLoop = iCount Then
                 'get last value
                 sHIFlag = Mid(ValidFlags, iStartPosition, iCount - iStartPosition + 1)
                 ' The last piece has no separator after it, so it is taken when the loop reaches

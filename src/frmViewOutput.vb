@@ -151,7 +151,6 @@ Public Class frmViewOutput
 
         Dim objSR As IO.StreamReader
         Dim sTextLine, sAllText As String
-        Dim sPoint As System.Drawing.Point
 
         '***  Open file to display 
         objSR = New IO.StreamReader(FileName)
@@ -177,8 +176,7 @@ Public Class frmViewOutput
         tbOutput.Select(0, 0)
 
         '***  Set form location and height
-        sPoint = New Point(m_iXLocation, m_iYLocation)
-        Me.Location = sPoint
+        Me.Location = New Point(m_iXLocation, m_iYLocation)
 
         Me.Height = m_iFormHeight
 
