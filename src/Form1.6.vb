@@ -15,11 +15,11 @@ Partial Public Class Form1
         Dim sExtract As String
         Dim ColumnNo As Integer
         Dim FieldsArrayList, StartPosArrayList As ArrayList
-        Dim YHolder As Array
-        Dim XHolder(,) As String
-        Dim HeaderRow() As String
+        Dim LayoutArray As Array
+        Dim LayoutFields(,) As String
+        Dim RecordLines() As String
         Dim objStreamReader As StreamReader
-        Dim sFirstFiveFromReadLine As String
+        Dim sReadLine As String
         Dim sFirstCharacter As String
         Dim sFilterCriteria As String
         Dim iCount As Integer = 0
@@ -40,81 +40,77 @@ Partial Public Class Form1
         ' Any DelimitedCode other than "Delimited" and "FixedWidth" returns Nothing without
         ' setting bTerminateRun.
         If DelimitedCode = "FixedWidth" Then
-            Dim sInString2Holder(ValidLines.Length - 1) As String
-            Dim sColWidth2A(ValidLines.Length - 1) As Integer
-            Dim Column1, Column2, ColumnWidth As String
+            Dim sLayout, sLetter, sColWidth As String
 
 
             FieldsArrayList = New ArrayList()
             For i = 0 To ValidLines.Length - 1
                 ' Commas are added at both ends so that every entry, the first and last included,
                 ' is enclosed by commas when it is split into letter and width below.
-                Column1 = "," & fcnInString2(Convert.ToString(ValidLines.GetValue(i)), Chr(34), 5, Chr(34), False) & ","
+                sLayout = "," & fcnInString2(Convert.ToString(ValidLines.GetValue(i)), Chr(34), 5, Chr(34), False) & ","
 
-                sInString2Holder.SetValue(Column1, i)
-                sColWidth2A.SetValue(fcnNumberOfFileColumns(Column1, True), i)
-                ColumnNo = Convert.ToInt32(sColWidth2A.GetValue(i))
-                ' Each row of XHolder is one field: column 0 holds its letter code and column 1
+                ColumnNo = fcnNumberOfFileColumns(sLayout, True)
+                ' Each row of LayoutFields is one field: column 0 holds its letter code and column 1
                 ' its width.
-                ReDim XHolder(ColumnNo - 1, 1)
+                ReDim LayoutFields(ColumnNo - 1, 1)
                 For j = 0 To ColumnNo - 1
-                    Column2 = fcnInString2(Column1, ",", j + 1, ".", False)
-                    ColumnWidth = fcnInString2(Column1, ".", j + 1, ",", False)
-                    XHolder.SetValue(Column2, j, 0)
-                    XHolder.SetValue(ColumnWidth, j, 1)
+                    sLetter = fcnInString2(sLayout, ",", j + 1, ".", False)
+                    sColWidth = fcnInString2(sLayout, ".", j + 1, ",", False)
+                    LayoutFields.SetValue(sLetter, j, 0)
+                    LayoutFields.SetValue(sColWidth, j, 1)
                 Next
-                FieldsArrayList.Add(XHolder)
+                FieldsArrayList.Add(LayoutFields)
             Next
 
             Dim RowLength As Integer
             Dim sColumnStringContents As String
-            Dim sColumnText(), iStartLocation As String
+            Dim sRecordCodes(), sRecordCode As String
 
             RowLength = ValidLines.Length
-            ReDim sColumnText(RowLength - 1)
+            ReDim sRecordCodes(RowLength - 1)
             For i = 0 To RowLength - 1
                 sColumnStringContents = Convert.ToString(ValidLines.GetValue(i))
                 ' fcnInString returns the text after "POS" up to the second space, which keeps the
                 ' space just after "POS". Trim removes it. Example: "POS AB 1" gives " AB", stored
                 ' as "AB".
-                iStartLocation = fcnInString(sColumnStringContents, "POS", 2, " ")
-                iStartLocation = Trim(iStartLocation)
-                sColumnText.SetValue(iStartLocation, i)
+                sRecordCode = fcnInString(sColumnStringContents, "POS", 2, " ")
+                sRecordCode = Trim(sRecordCode)
+                sRecordCodes.SetValue(sRecordCode, i)
             Next
 
-            ReDim HeaderRow(0)
+            ReDim RecordLines(0)
             Try
                 objStreamReader = New StreamReader(sInputFileName)
-                sFirstFiveFromReadLine = objStreamReader.ReadLine
+                sReadLine = objStreamReader.ReadLine
 
                 If bInputHeaderRow Then
-                    sFirstCharacter = Microsoft.VisualBasic.Left(sFirstFiveFromReadLine, 1)
+                    sFirstCharacter = Microsoft.VisualBasic.Left(sReadLine, 1)
                     ' Lines starting with ";" before the header row are skipped. The first other
                     ' line is kept as sInputHeaderRow and is not converted.
                     Do While sFirstCharacter = ";"
-                        sFirstFiveFromReadLine = objStreamReader.ReadLine
-                        sFirstCharacter = Microsoft.VisualBasic.Left(sFirstFiveFromReadLine, 1)
+                        sReadLine = objStreamReader.ReadLine
+                        sFirstCharacter = Microsoft.VisualBasic.Left(sReadLine, 1)
                     Loop
-                    sInputHeaderRow = sFirstFiveFromReadLine
-                    sFirstFiveFromReadLine = objStreamReader.ReadLine
+                    sInputHeaderRow = sReadLine
+                    sReadLine = objStreamReader.ReadLine
                 End If
                 Do
                     'BOF is beginning of file; beginning of file is just after the header row
-                    sFilterCriteria = Microsoft.VisualBasic.Left(sFirstFiveFromReadLine, 5)
+                    sFilterCriteria = Microsoft.VisualBasic.Left(sReadLine, 5)
                     For i = 0 To ValidLines.Length - 1
-                        sExtract = Convert.ToString(sColumnText.GetValue(i))
+                        sExtract = Convert.ToString(sRecordCodes.GetValue(i))
                         ' Only the first five characters are searched, so an identifier must lie
-                        ' there to count. HeaderRow collects the matching data lines, and a line
+                        ' there to count. RecordLines collects the matching data lines, and a line
                         ' holding several identifiers is stored once per match.
                         ColumnNo = InStr(sFilterCriteria, sExtract)
                         If ColumnNo > 0 Then
-                            ReDim Preserve HeaderRow(iCount)
-                            HeaderRow.SetValue(sFirstFiveFromReadLine, iCount)
+                            ReDim Preserve RecordLines(iCount)
+                            RecordLines.SetValue(sReadLine, iCount)
                             iCount = iCount + 1
                         End If
                     Next
-                    sFirstFiveFromReadLine = objStreamReader.ReadLine
-                Loop Until sFirstFiveFromReadLine Is Nothing
+                    sReadLine = objStreamReader.ReadLine
+                Loop Until sReadLine Is Nothing
                 objStreamReader.Close()
 
             Catch exc As Exception
@@ -131,18 +127,18 @@ Partial Public Class Form1
                 Dim iQty As Integer
 
                 For i = 0 To FieldsArrayList.Count - 1
-                    YHolder = FieldsArrayList.Item(i)
+                    LayoutArray = FieldsArrayList.Item(i)
 
-                    ' YHolder holds one row of letter and width per field, so Length / 2 is the
+                    ' LayoutArray holds one row of letter and width per field, so Length / 2 is the
                     ' field count.
-                    CurrentFieldsQty = Convert.ToInt32(YHolder.Length / 2)
+                    CurrentFieldsQty = Convert.ToInt32(LayoutArray.Length / 2)
                     ReDim StartPos(CurrentFieldsQty - 1)
                     ' Start positions are 1-based for Mid, and each one adds the previous field's
                     ' width. Example: widths 3, 5, 2 give starts 1, 4, 9. The last width is never
                     ' needed here.
                     StartPos.SetValue(1, 0)
                     For j = 0 To CurrentFieldsQty - 2
-                        iQty = Convert.ToInt32(YHolder.GetValue(j, 1))
+                        iQty = Convert.ToInt32(LayoutArray.GetValue(j, 1))
                         StartMark = StartMark + iQty
                         StartPos.SetValue(StartMark, j + 1)
                     Next
@@ -161,7 +157,7 @@ Partial Public Class Form1
 
             Dim LettersArr As Array
             Dim ColumnString As String
-            Dim NumberOfQty As Integer
+            Dim NoOfLetters As Integer
             Dim HeaderRowArray As Array
 
             'Line up the header columns of the data being converted with which column has the maximum number
@@ -170,25 +166,25 @@ Partial Public Class Form1
             For i = 0 To FieldsArrayList.Count - 1
                 LettersArr = FieldsArrayList.Item(i)
                 ColumnString = fcnConvertArrayToString1(fcnReturnValidLetters(LettersArr, 0))
-                NumberOfQty = fcnNumberOfFileColumns(ColumnString, False)
+                NoOfLetters = fcnNumberOfFileColumns(ColumnString, False)
                 ' Because of >=, a tie lets the later layout supply the headers. k starts at 0, so
                 ' the first layout is always taken at least.
-                If NumberOfQty >= k Then
-                    k = NumberOfQty
+                If NoOfLetters >= k Then
+                    k = NoOfLetters
                     m = i 'm stores the Array number that contains the header information
                 End If
             Next
 
             'I am creating ArrayLists to store the start position and the headers for future reference
-            Dim ColsWidthArray() As Integer, HeaderColsArray() As String 'I am using array instead of arraylists
-            Dim iArray As Integer
-            ReDim ColsWidthArray(k - 1)
+            Dim LongestLayoutCols() As Integer, HeaderColsArray() As String 'I am using array instead of arraylists
+            Dim iColWidth As Integer
+            ReDim LongestLayoutCols(k - 1)
             ReDim HeaderColsArray(k - 1)
             For i = 0 To FieldsArrayList.Count - 1
                 ' The longest layout maps each of its columns to itself, 0 to k-1.
                 If i = m Then  'This code is for the longest line
                     For j = 0 To k - 1 'j represents the number of entries with the most entries
-                        ColsWidthArray.SetValue(j, j)
+                        LongestLayoutCols.SetValue(j, j)
                         LettersArr = FieldsArrayList.Item(i)
                         HeaderRowArray = fcnReturnValidLetters(LettersArr, 0)
                         HeaderColsArray.SetValue(HeaderRowArray.GetValue(j), j)
@@ -196,12 +192,12 @@ Partial Public Class Form1
                 End If
             Next
 
-            Dim HeaderColsArrList, StartingPositionArrList As ArrayList
+            Dim HeaderColsArrList, LayoutColsArrList As ArrayList
             HeaderColsArrList = New ArrayList
-            StartingPositionArrList = New ArrayList
+            LayoutColsArrList = New ArrayList
             For i = 0 To FieldsArrayList.Count - 1
                 If i = m Then  'This code is for the longest line
-                    StartingPositionArrList.Add(ColsWidthArray)
+                    LayoutColsArrList.Add(LongestLayoutCols)
                     HeaderColsArrList.Add(HeaderColsArray)
                 Else 'Here is the rest of the code
                     LettersArr = FieldsArrayList.Item(i)
@@ -212,7 +208,7 @@ Partial Public Class Form1
                     sRightHand = fcnConvertArrayToString1(HeaderRowArray)
                     'Here we will find what letters are in our returned set
                     Dim iLetterLocation As Integer
-                    Dim StartingPositionArray(HeaderRowArray.Length - 1) As Integer
+                    Dim LayoutCols(HeaderRowArray.Length - 1) As Integer
                     Dim sFindLetter As String
                     For j = 0 To HeaderRowArray.Length - 1
                         sFindLetter = Convert.ToString(HeaderRowArray.GetValue(j))
@@ -222,33 +218,33 @@ Partial Public Class Form1
                         ' longest letters "PNEZD" and this layout's "ND" give columns 1 and 4. A
                         ' letter missing from the longest layout gives -1 and is not copied, and a
                         ' repeated letter always maps to its first place.
-                        StartingPositionArray.SetValue(iLetterLocation - 1, j)
+                        LayoutCols.SetValue(iLetterLocation - 1, j)
                     Next
-                    StartingPositionArrList.Add(StartingPositionArray)
+                    LayoutColsArrList.Add(LayoutCols)
                 End If
             Next
 
             ' There is one row per data line collected above and one column per P, N, E, Z or D
             ' field of the longest layout. Cells that no field fills stay Nothing until they are
             ' replaced with "0" below.
-            Dim Contents(HeaderRow.Length - 1, k - 1), sTarget, sColumnString As String
-            Dim XYHolder, XPositionHolder As Array
-            Dim XHolderCombination, iHolder As Integer
-            For i = 0 To HeaderRow.Length - 1
-                sColumnString = Convert.ToString(HeaderRow.GetValue(i))
-                For j = 0 To sColumnText.Length - 1
-                    sTarget = Convert.ToString(sColumnText.GetValue(j))
+            Dim Contents(RecordLines.Length - 1, k - 1), sTarget, sColumnString As String
+            Dim LineLayoutFields, LineLayoutCols As Array
+            Dim iLayoutNo, iContentsCol As Integer
+            For i = 0 To RecordLines.Length - 1
+                sColumnString = Convert.ToString(RecordLines.GetValue(i))
+                For j = 0 To sRecordCodes.Length - 1
+                    sTarget = Convert.ToString(sRecordCodes.GetValue(j))
                     ColumnNo = InStr(sColumnString, sTarget)
                     ' Only an identifier at the very start of the line selects the layout. The
                     ' first match in ValidLines order wins.
                     If ColumnNo = 1 Then
-                        XHolderCombination = j
+                        iLayoutNo = j
                         Exit For
                     End If
                     ' This test comes after the match test, so a match on the last identifier
                     ' exits before the message. Reaching here means no identifier starts the line,
                     ' and the whole conversion stops with Nothing.
-                    If j = sColumnText.Length - 1 Then
+                    If j = sRecordCodes.Length - 1 Then
                         sMessage = "The selected format: " & cbFileFormatInputFile.Text & Chr(13)
                         sMessage = sMessage & "was unable to read the file: " & sInputFileName
                         MessageBox.Show(sMessage, "Conversion Failed", _
@@ -258,28 +254,28 @@ Partial Public Class Form1
                     End If
                 Next
 
-                ' FieldsArrayList, StartPosArrayList, StartingPositionArrList and sColumnText are
-                ' all filled in ValidLines order, so the one index XHolderCombination picks the
+                ' FieldsArrayList, StartPosArrayList, LayoutColsArrList and sRecordCodes are
+                ' all filled in ValidLines order, so the one index iLayoutNo picks the
                 ' matching layout in each.
-                YHolder = StartPosArrayList.Item(XHolderCombination)
-                XYHolder = FieldsArrayList.Item(XHolderCombination)
+                LayoutArray = StartPosArrayList.Item(iLayoutNo)
+                LineLayoutFields = FieldsArrayList.Item(iLayoutNo)
 
-                For j = 0 To Convert.ToInt32(XYHolder.Length / 2) - 1
-                    sTarget = Convert.ToString(XYHolder.GetValue(j, 0))
+                For j = 0 To Convert.ToInt32(LineLayoutFields.Length / 2) - 1
+                    sTarget = Convert.ToString(LineLayoutFields.GetValue(j, 0))
                     If fcnCheckForValidLetter(sTarget) Then
-                        ColumnNo = Convert.ToInt32(YHolder.GetValue(j)) 'ColumnNo represents the starting position
-                        iArray = Convert.ToInt32(XYHolder.GetValue(j, 1)) 'stores the width of the column
+                        ColumnNo = Convert.ToInt32(LayoutArray.GetValue(j)) 'ColumnNo represents the starting position
+                        iColWidth = Convert.ToInt32(LineLayoutFields.GetValue(j, 1)) 'stores the width of the column
                         ' Fields with other letters are not copied, but their widths still count
                         ' in the start positions, so later fields keep their true place in the
                         ' line.
-                        sExtract = Mid(sColumnString, ColumnNo, iArray)
-                        XPositionHolder = StartingPositionArrList.Item(XHolderCombination)
+                        sExtract = Mid(sColumnString, ColumnNo, iColWidth)
+                        LineLayoutCols = LayoutColsArrList.Item(iLayoutNo)
                         ' iPosition counts only the valid-letter fields seen so far on this line.
                         ' That is the same order fcnReturnValidLetters used to build
-                        ' XPositionHolder, so the two stay in step only while both skip the same
+                        ' LineLayoutCols, so the two stay in step only while both skip the same
                         ' letters.
-                        iHolder = Convert.ToInt32(XPositionHolder.GetValue(iPosition)) 'Store value and location
-                        If iHolder >= 0 Then Contents.SetValue(sExtract, i, iHolder)
+                        iContentsCol = Convert.ToInt32(LineLayoutCols.GetValue(iPosition)) 'Store value and location
+                        If iContentsCol >= 0 Then Contents.SetValue(sExtract, i, iContentsCol)
                         iPosition = iPosition + 1
                     End If
                 Next
