@@ -332,13 +332,13 @@ Partial Public Class Form1
         'this function finds alphabets and moves them to the beginning of the array set
         Dim RowLetter As String
         Dim i, Count As Integer
-        Dim RankNum As Integer
+        Dim NoOfRows As Integer
         Dim NewArray(0) As String
 
         ' Length divided by Rank gives the row count only for the n-by-2 arrays built from the
         ' format file: 2n cells over rank 2 give n rows.
-        RankNum = Convert.ToInt32(MyArray.Length / MyArray.Rank)
-        For i = 0 To RankNum - 1
+        NoOfRows = Convert.ToInt32(MyArray.Length / MyArray.Rank)
+        For i = 0 To NoOfRows - 1
             RowLetter = Convert.ToString(MyArray.GetValue(i, LetterPosition))
             If fcnCheckForValidLetter(RowLetter) Then
                 ReDim Preserve NewArray(Count)
@@ -399,10 +399,9 @@ Partial Public Class Form1
     Public Function fcnTrimArray(ByVal CheckArray As System.Array, ByVal MyArray As System.Array) As Array
         'this is a special sub for files such as the Fidessa 5-day files
         Dim NewArray(,) As String
-        Dim CheckString, HolderString As String
-        Dim i, j, CheckLength, RankNum As Integer
+        Dim CheckString As String
+        Dim i, j, CheckLength As Integer
         CheckLength = CheckArray.Length
-        RankNum = CInt(MyArray.Length / MyArray.Rank)
         CheckString = Convert.ToString(CheckArray.GetValue(CheckLength - 1))
         ' The last column is dropped only when the last check entry is ">", keeping CheckLength -
         ' 1 columns. Any other value returns Nothing.
@@ -410,7 +409,6 @@ Partial Public Class Form1
             ReDim NewArray(MyArray.GetUpperBound(0), CheckLength - 2)
             For i = 0 To MyArray.GetUpperBound(0)
                 For j = 0 To (CheckArray.GetUpperBound(0) - 1)
-                    HolderString = Convert.ToString(MyArray.GetValue(i, j))
                     NewArray.SetValue(Convert.ToString(MyArray.GetValue(i, j)), i, j)
                 Next
             Next
@@ -423,18 +421,17 @@ Partial Public Class Form1
         'this sub eliminates blank rows in a CSV file, passed MyArray
         'in this form: MyArray(0...999, 0...63) as string
         '2-dimensional array
-        Dim RankNum, ColNum As Integer
+        Dim NoOfCols, NoOfRows As Integer
         Dim NewArray(,) As String
         Dim RowNum, ColumnNum As Integer
         Dim sInputString As String
         Dim EntryInRow As Integer = 0 'a counter
-        ' Here ColNum holds the row count and RankNum the column count.
-        ColNum = MyArray.GetUpperBound(0) + 1 'returns number of rows
-        RankNum = CInt(MyArray.Length / ColNum)
-        Dim RowList(ColNum - 1) As Integer
+        NoOfRows = MyArray.GetUpperBound(0) + 1 'returns number of rows
+        NoOfCols = CInt(MyArray.Length / NoOfRows)
+        Dim RowList(NoOfRows - 1) As Integer
         Dim Row As Integer
-        For RowNum = 0 To ColNum - 1
-            For ColumnNum = 0 To RankNum - 1
+        For RowNum = 0 To NoOfRows - 1
+            For ColumnNum = 0 To NoOfCols - 1
                 sInputString = Convert.ToString(MyArray.GetValue(RowNum, ColumnNum))
                 If sInputString <> "" Then
                     'a spreadsheet with no data is assumed to not have any contents
@@ -447,7 +444,7 @@ Partial Public Class Form1
         Next
 
         'count the rows to keep
-        For RowNum = 0 To ColNum - 1
+        For RowNum = 0 To NoOfRows - 1
             If CInt(RowList.GetValue(RowNum)) = 1 Then
                 EntryInRow = EntryInRow + 1
             End If
@@ -455,17 +452,17 @@ Partial Public Class Form1
 
         ' If every row is blank, EntryInRow is 0 and the result has zero rows. Kept rows stay in
         ' their original order.
-        ReDim NewArray(EntryInRow - 1, RankNum - 1)
+        ReDim NewArray(EntryInRow - 1, NoOfCols - 1)
 
         Dim bKeepRow As Boolean 'store those rows we want to keep
 
-        For RowNum = 0 To ColNum - 1
+        For RowNum = 0 To NoOfRows - 1
             If CInt(RowList.GetValue(RowNum)) = 1 Then
                 bKeepRow = True
             Else
                 bKeepRow = False
             End If
-            For ColumnNum = 0 To RankNum - 1
+            For ColumnNum = 0 To NoOfCols - 1
                 sInputString = Convert.ToString(MyArray.GetValue(RowNum, ColumnNum))
                 If bKeepRow Then
                     NewArray.SetValue(sInputString, Row, ColumnNum)
@@ -486,21 +483,21 @@ Partial Public Class Form1
         'LetterCode is the format string for the input format picked in by user
         'ColKeys are parameters controlling which column to keep or eliminate
 
-        Dim i, j, ColNum, RankNum, ColCount As Integer
+        Dim i, j, NoOfKeys, NoOfRows, ColCount As Integer
         Dim HolderString, IsOrIsnt As String
         Dim NewArray(,) As String
-        RankNum = Contents.GetUpperBound(0) + 1 'number of rows--Note this is the input data
+        NoOfRows = Contents.GetUpperBound(0) + 1 'number of rows--Note this is the input data
         ' The output width comes from LetterCodes, not from how many keys are "1". Kept columns
         ' are packed to the left, and any unfilled trailing cells stay Nothing.
         ColCount = fcnNumberOfFileColumns(LetterCodes, False)
-        ColNum = ColKeys.GetUpperBound(0) + 1 'Note this is from ToValidLetters parameter area
+        NoOfKeys = ColKeys.GetUpperBound(0) + 1 'Note this is from ToValidLetters parameter area
         'Note each letter represents a column of input data.  ColKeys are parameter codes telling which column
         'to keep or delete
         Dim CKCounter As Integer
-        ReDim NewArray(RankNum - 1, ColCount - 1)
-        For j = 0 To RankNum - 1
+        ReDim NewArray(NoOfRows - 1, ColCount - 1)
+        For j = 0 To NoOfRows - 1
             CKCounter = 0 'used for column keys that have no data to eliminate
-            For i = 0 To ColNum - 1
+            For i = 0 To NoOfKeys - 1
                 'ColKeys are parameter codes telling which column to keep or delete
                 '1=keep
                 '(space)=eliminate
@@ -519,17 +516,16 @@ Partial Public Class Form1
     Public Function fcnTrimArraySpaces(ByVal MyArray As System.Array) As Array
         'this sub eliminates leading and trailing blanks from data
         'in the contents array
-        Dim RankNum, ColNum As Integer
+        Dim NoOfCols, NoOfRows As Integer
         Dim NewArray(,) As String
         Dim RowNum, ColumnNum As Integer
         Dim sInputString As String
         Try
-            ColNum = MyArray.GetUpperBound(0) + 1 'returns number of rows
-            RankNum = CInt(MyArray.Length / ColNum)
-            ReDim NewArray(ColNum - 1, RankNum - 1)
-            Dim RowList(ColNum - 1) As Integer
-            For RowNum = 0 To ColNum - 1
-                For ColumnNum = 0 To RankNum - 1
+            NoOfRows = MyArray.GetUpperBound(0) + 1 'returns number of rows
+            NoOfCols = CInt(MyArray.Length / NoOfRows)
+            ReDim NewArray(NoOfRows - 1, NoOfCols - 1)
+            For RowNum = 0 To NoOfRows - 1
+                For ColumnNum = 0 To NoOfCols - 1
                     'loops through array and removes all leading and trailing blanks
                     'from elements
                     sInputString = Convert.ToString(MyArray.GetValue(RowNum, ColumnNum))
