@@ -99,8 +99,6 @@ Partial Public Class Form1
     ''' </summary>
     Public Sub subSetRegistry()
         'Set registry with values from the form
-        Dim sLocationX As String, sLocationY As String
-
         sRegProgramFilePath = Application.StartupPath.ToString
         sRegFileNameInput = sInputFileName
         sRegDefaultFolderInputFiles = sDefaultFolderInputFiles
@@ -237,12 +235,11 @@ Partial Public Class Form1
                             ByVal sFormatCode2OutputFile As String, _
                             ByVal HeaderRow As Boolean)
 
-        Dim iColumn, iRow, iTotalRows, iTotalColumns, i As Integer
+        Dim iColumn, iRow, iTotalRows, iTotalColumns As Integer
         Dim sString As String
         Dim fileData As System.IO.StreamWriter
         Dim sMessage As String
         Dim iDelimiter As Integer
-        Dim bReplace As Boolean
         Dim iStartValue As Integer
 
         'Determine delimeter code for Output file
@@ -263,7 +260,6 @@ Partial Public Class Form1
                 ' If the user declines to overwrite, the method returns without writing anything
                 ' and without setting bTerminateRun.
                 If fcnOverwiteOutputFile(arrOutputFile) Then
-                    bReplace = True
                     System.IO.File.Delete(sOutputFileName)
                 Else
 

@@ -140,20 +140,15 @@ Partial Public Class Form1
         Dim c As Integer
         Dim CleanColCodesString As String
         Dim ColCodesArray As Array
-        Dim ArrayAllElevValCol As Integer
         Dim iLastColIdxColCodes As Integer
         Dim NoOfRowsOfArray As Integer
         Dim ElevIdxColCodes As Integer
         Dim CommentIdxColCodes As Integer
-        Dim iCommentIdxArray As Integer
-        Dim iElevIdxArray As Integer
         Dim ElevCommentArray(,) As String
-        Dim NoOfColsOfElevCommentArray As Integer
         Dim sColCodes As String
         Dim sElevValue As String
         Dim sCommentValue As String
         Dim NoOfColsOfArray As Integer
-        Dim iArrayRowNo As Integer
 
         'Clean up ColCodes string if required
         CleanColCodesString = fcnCleanString(ColCodes, ",")
@@ -437,7 +432,6 @@ Partial Public Class Form1
         Dim NewArrayNoOfRows As Integer
         Dim c As Integer
         Dim r As Integer
-        Dim iCnt As Integer
 
         Dim TestArray1 As Integer
         ' A Nothing array throws on Length, and the other array is then returned unchanged. If
@@ -485,15 +479,10 @@ fcnCombineArrays_Skip:
 
     Public Function fcnGenerateOutputFile(ByVal arrOutputFile As Array, ByVal sFormatCode2OutputFile As String, ByVal FormatLetters As Array, ByVal HeaderRow As Boolean, Optional ByVal OutputFormat As String = "") As String
         Dim c As Integer
-        Dim r As Integer
-        Dim sTemp As String
-        Dim iLineMax As Integer
         Dim sOutputString As String
         Dim iNoOfColumns As Integer
         Dim iNoOfRows As Integer
         Dim sLine As String
-        Dim sCurrentOutputFileLine As String
-        Dim sDelimiterCharacter As String
         Dim iASCII_CodeValue As Integer
         Dim bBooleanResult As Boolean
         Dim sCurrentFormatLetter As String
@@ -782,11 +771,8 @@ fcnGenerateOutputFileFatal:
         Dim iComma As Integer
         Dim iTab As Integer
         Dim iSpace As Integer
-        Dim MaxNoOfSamples As Integer
-        Dim SampleCnt As Integer
         Dim iTally As Integer
         Dim PreviousChar As String
-        Dim ASCII_CodeNo As Integer
         Dim CurrentChar As String
         Dim MaxChar As String
         Dim c As Integer
@@ -801,7 +787,6 @@ fcnGenerateOutputFileFatal:
             PreviousChar = Mid(sLine, 1, 1)
             For c = 2 To iTally
                 CurrentChar = Mid(sLine, c, 1)
-                ASCII_CodeNo = Asc(CurrentChar)
                 If CurrentChar = "," Then
                     ' Repeated characters count once per run, so space-padded columns like "1
                     ' 100" count one space, not four.
@@ -856,9 +841,7 @@ ContinueReading:
         '           letter have been extracted.
         'Return Value: returns an array containing which contains in the first column the length units and conversion factor in the second column.
 
-        Dim iLines As Integer
         Dim c As Integer
-        Dim sTemp As String
         Dim iColCnt As Integer
         Dim iRowCnt As Integer
         Dim sFileName As String

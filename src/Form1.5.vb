@@ -143,7 +143,7 @@ Partial Public Class Form1
         ByVal LetterCodes As Array) As Array
 
     Dim i, k, No_of_column_codes, No_of_rows As Integer
-    Dim sColCode, sDataCell As String, iDataCellLength As Integer
+    Dim sColCode, sDataCell As String
     Dim decConversionFormula As Decimal, decDataCell As Decimal
     Dim decConvertedDataCell As Decimal
     Dim arrConverted(,) As String
@@ -158,7 +158,6 @@ Partial Public Class Form1
     For i = 0 To No_of_rows
       For k = 0 To No_of_column_codes - 1
         sDataCell = Convert.ToString(OutputFile.GetValue(i, k))
-        iDataCellLength = Len(sDataCell)
         sColCode = CStr(LetterCodes.GetValue(k))
         ' Convert to output file factor
         If sColCode = "N" Or sColCode = "E" Or sColCode = "Z" Then
@@ -174,10 +173,8 @@ Partial Public Class Form1
             If sColCode = "Z" Then
               ' For example "12.3456" with a precision of "0.00" becomes "12.35".
               sDataCell = fcnConvertStringToNumber(sDataCell, sElevPrecision)
-              iDataCellLength = iDataCellLength
             Else
               sDataCell = fcnConvertStringToNumber(sDataCell, sXYPrecision)
-              iDataCellLength = iDataCellLength
             End If
 
             arrConverted.SetValue(sDataCell, i, k)

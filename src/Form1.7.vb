@@ -20,10 +20,8 @@ Partial Public Class Form1
         Dim lngLineLen As Integer
         Dim i As Integer
         Dim FoundPos As Integer
-        Dim EndMarkPos As Integer
         Dim StringTemp As String
         Dim SearchCharLen As Integer
-        Dim MarkCharLen As Integer
         Dim NumFound As Integer
         Dim LastSearchChar As Integer
         Dim strAnswer As String
@@ -50,7 +48,6 @@ Partial Public Class Form1
                     ' follows, the outer loop goes on, the count passes NumberOfSearches and the
                     ' result is blank.
                     If EndMarker <> "" Then
-                        EndMarkPos = i
                         For lngLineLen = i + 1 To LastSearchChar
                             StringTemp = Mid(LongString, lngLineLen, 1)
                             If StringTemp = EndMarker Then
@@ -149,7 +146,7 @@ GetNextLine:
     ''' ReadEntireLine returns the whole matching line.
     ''' </summary>
     Function fcnInStringFile(ByVal FileName As String, ByVal SearchString As String, ByVal ReadEntireLine As Boolean, Optional ByVal NumberOfSearches As Integer = 1) As String
-        Dim i As Integer, lnglineLen As Integer, NumFound As Integer, SearchLen As Integer, testchar As String
+        Dim lnglineLen As Integer, NumFound As Integer, SearchLen As Integer, testchar As String
         Dim lngFoundPos As Integer, Line As String, strAnswer As String
 
         Dim rdFile As StreamReader = New StreamReader(FileName)
@@ -190,8 +187,7 @@ GetNextLine:
     '   all the lines in a given file that have a given
     '   search string.
     Function fcnInStringFileExtract(ByVal FileName As String, ByVal SearchString1 As String, Optional ByVal SearchString2 As String = "", Optional ByVal IgnoreComments As Boolean = False) As System.Array
-        Dim i As Integer, lnglineLen As Integer, NumFound As Integer, SearchLen As Integer, testchar As String
-        Dim lngFoundPos As Integer
+        Dim testchar As String
         Dim SearchPos As Integer
         Dim Line As String
         Dim Array1() As String
@@ -203,7 +199,6 @@ GetNextLine:
         '---------get first search
         ReDim Array1(0)
         Ignore = False
-        SearchLen = Len(SearchString1)
         Do
             Line = rdFile.ReadLine
             ' Ignore only changes when IgnoreComments is True; otherwise every line is eligible.
@@ -278,8 +273,6 @@ GetNextLine:
     Protected Overrides Function ProcessDialogKey(ByVal keyData As Keys) As Boolean
         '   Overrides the "Enter" and "Esc" buttons to emulate
         '   Return key tab
-        Dim strName As String
-        strName = keyData.ToString
 
         ' Enter without Shift clicks the AcceptButton, if one is set, and then runs the
         ' per-control action.
@@ -325,12 +318,9 @@ GetNextLine:
         Dim CB_Coll As Collection
         CB_Coll = fcnCB_Collection()
         Dim CB As ComboBox
-        Dim ctlName As String
-        Dim i As Integer
         Dim intCBIndex As Integer, intCBItemCount As Integer
 
         For Each CB In CB_Coll
-            ctlName = CB.Name
             If CB.Focused = True Then
                 ' The position comes from the first item whose text starts with the box text, not
                 ' from SelectedIndex. Text matching no item gives -1.
@@ -359,11 +349,8 @@ GetNextLine:
         Dim CB_Coll As Collection
         CB_Coll = fcnCB_Collection()
         Dim CB As ComboBox
-        Dim ctlName As String
-        Dim i As Integer
         Dim intCBIndex As Integer, intCBItemCount As Integer, intCBIndexNew As Integer
         For Each CB In CB_Coll
-            ctlName = CB.Name
             If CB.Focused = True Then
                 intCBIndex = CB.FindString(CB.Text)
                 intCBItemCount = CB.Items.Count
@@ -393,8 +380,6 @@ GetNextLine:
         Dim ctlFind As Control
 
         Dim ctlName As String
-        Dim intPos As Integer
-        Dim i As Integer
         Dim blnFocus As Boolean
         ctlName = ""
         blnFocus = False

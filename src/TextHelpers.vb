@@ -637,7 +637,7 @@ Public Class TextHelpers
         Dim NewArray(Rows - 1, Cols - 1) As String
 
         ' Fill the first array
-        Dim ctr, ctrX, ctrY, ctrX2 As Integer
+        Dim ctr As Integer
         For ctr = StartRow To Math.Min(EndRow, Rows - 1) ' RowItr =StartRow, up to EndRow, Increase by 1 row
             ' Place record in first column
             NewArray.SetValue(MyArray1D.GetValue(ctr), ctr, 0)
@@ -696,7 +696,7 @@ Public Class TextHelpers
         End If
 
         ' Fill the first array
-        Dim ctr, ctrX, ctrY, ctrX2 As Integer
+        Dim ctr As Integer
         Dim Item As String
         For ctr = 0 To Cols - 1
             ' Get the current row value

@@ -259,7 +259,6 @@ Public Class frmViewOutput
         Dim iNoOfDataCols, iDelim As Integer
         Dim i, iLen As Integer
         Dim bIsComma, bIsSpace, bIsTab As Boolean
-        Dim sTextLine As String
         Dim objSW As IO.StreamWriter
         Dim xlApp As Excel.Application
         Dim ColumnsArraycolSpaces() As Int32
@@ -321,7 +320,6 @@ Public Class frmViewOutput
         objSW = System.IO.File.CreateText(sWorkingFileName)
 
         '*** Write the text to the temporary output file 
-        sTextLine = m_sxlText
         ' The file gets xlText, not the displayed text, so it can differ from what the window
         ' shows.
         objSW.Write(m_sxlText)
@@ -479,8 +477,6 @@ Public Class frmViewOutput
 
         Const WM_KEYDOWN As Integer = &H100
         Const WM_SYSKEYDOWN As Integer = &H104
-        Dim sControl As String
-        sControl = sControlFocus
 
         If msg.Msg = WM_KEYDOWN Or msg.Msg = WM_SYSKEYDOWN Then
             Select Case keyData
@@ -489,12 +485,8 @@ Public Class frmViewOutput
                 Case Keys.Right
                     Return False    ' suppress Right key
                 Case Keys.Up
-                    Dim sTopText As String
-                    sTopText = ""
                     Return True     ' suppress Up key
                 Case Keys.Down
-                    Dim sBottomText As String
-                    sBottomText = ""
                     Return True     ' suppress Down key
             End Select
 
@@ -505,8 +497,6 @@ Public Class frmViewOutput
     End Function
 
     Protected Overrides Function ProcessDialogKey(ByVal keyData As System.Windows.Forms.Keys) As Boolean
-        Dim sKeyData As String
-        sKeyData = keyData.ToString
         If (keyData And Keys.Return) = Keys.Return Then
             ' Shift+Enter is not handled here.
             If (keyData And Keys.Shift) <> 0 Then
