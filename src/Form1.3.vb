@@ -99,7 +99,7 @@ Partial Public Class Form1
     ''' </summary>
     Public Sub subSetRegistry()
         'Set registry with values from the form
-        sRegProgramFilePath = Application.StartupPath.ToString
+        sRegProgramFilePath = Application.StartupPath
         sRegFileNameInput = sInputFileName
         sRegDefaultFolderInputFiles = sDefaultFolderInputFiles
         sRegDefaultFolderOutputFiles = sDefaultFolderOutputFiles

@@ -21,10 +21,10 @@ Partial Public Class Form1
     ' letter line into an array if it is an XY OUTPUT type or elev output = Z
     '
     Dim LetterConversionArray(LetterCodes.Length - 1) As Decimal
-    sXYUnitsInputFile = Convert.ToString(cbXYUnitsInputFile.Text)
-    sElevUnitsInputFile = Convert.ToString(cbElevUnitsInputFile.Text)
-    sXYUnitsOutputFile = Convert.ToString(cbXYUnitsOutputFile.Text)
-    sElevUnitsOutputFile = Convert.ToString(cbElevUnitsOutputFile.Text)
+    sXYUnitsInputFile = cbXYUnitsInputFile.Text
+    sElevUnitsInputFile = cbElevUnitsInputFile.Text
+    sXYUnitsOutputFile = cbXYUnitsOutputFile.Text
+    sElevUnitsOutputFile = cbElevUnitsOutputFile.Text
 
     ' Length / Rank equals the row count only when the table has exactly two columns, because Rank
     ' is 2: column 0 holds the unit name and column 1 its factor.
