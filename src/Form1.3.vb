@@ -1,8 +1,5 @@
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
-#Region " Windows Form Designer generated code "
-
-#End Region
 
     ''' <summary>
     ''' Twin of subSetDefaultFormatsOutput for the input side: sets the input units, and after

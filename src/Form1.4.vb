@@ -10,11 +10,6 @@ Imports System.Runtime.InteropServices.Marshal
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-#Region " Windows Form Designer generated code "
-
-#End Region
-
-
     Public Sub subCreateUnitsFile()
         Try
             'if file already exists, then delete it

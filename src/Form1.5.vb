@@ -5,7 +5,7 @@ Imports F = System.Windows.Forms
 Partial Public Class Form1
   Inherits System.Windows.Forms.Form
 
-#Region "FORM01"
+#Region "Conversion Functions"
 
   Public Function fcnConversionByLetters(ByVal ConversionArray As Array, _
                                          ByVal LetterCodes As Array) As Array
