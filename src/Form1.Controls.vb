@@ -19,7 +19,7 @@ Partial Public Class Form1
         Me.mnuFile = New System.Windows.Forms.MenuItem()
         Me.mnuConvertFile = New System.Windows.Forms.MenuItem()
         Me.mnuExit = New System.Windows.Forms.MenuItem()
-        Me.MenuItem1 = New System.Windows.Forms.MenuItem()
+        Me.mnuTools = New System.Windows.Forms.MenuItem()
         Me.mnuDNRGarmin = New System.Windows.Forms.MenuItem()
         Me.mnuApplyAdjustments = New System.Windows.Forms.MenuItem()
         Me.mnuHelp = New System.Windows.Forms.MenuItem()
@@ -64,7 +64,7 @@ Partial Public Class Form1
         '
         'MainMenu1
         '
-        Me.MainMenu1.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuFile, Me.MenuItem1, Me.mnuHelp})
+        Me.MainMenu1.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuFile, Me.mnuTools, Me.mnuHelp})
         '
         'mnuFile
         '
@@ -82,11 +82,11 @@ Partial Public Class Form1
         Me.mnuExit.Index = 1
         Me.mnuExit.Text = "&Exit"
         '
-        'MenuItem1
+        'mnuTools
         '
-        Me.MenuItem1.Index = 1
-        Me.MenuItem1.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuDNRGarmin, Me.mnuApplyAdjustments})
-        Me.MenuItem1.Text = "&Tools"
+        Me.mnuTools.Index = 1
+        Me.mnuTools.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuDNRGarmin, Me.mnuApplyAdjustments})
+        Me.mnuTools.Text = "&Tools"
         '
         'mnuDNRGarmin
         '

@@ -6,7 +6,7 @@ Partial Public Class Form1
     ''' start-up the input header-row flag, from the format file line of the selected input format.
     ''' </summary>
     Public Sub subSetDefaultFormatsInput()
-        Dim sInFormat As String
+        Dim sMessage As String
         Dim sStringLine As String
         Try
             sStringLine = fcnInStringFile(sFullPathFormatFileName, cbFileFormatInputFile.Text, True, 1)
@@ -24,9 +24,9 @@ Partial Public Class Form1
         End Try
 
         'If no match exit sub and exit with no selection
-        sInFormat = "The header row codeing in the 'PELVILIA File Formats.txt'" & Chr(13)
-        sInFormat = sInFormat & "is not correct.  Please revise this file."
-        MessageBox.Show(sInFormat, "Incorrect Format", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        sMessage = "The header row codeing in the 'PELVILIA File Formats.txt'" & Chr(13)
+        sMessage = sMessage & "is not correct.  Please revise this file."
+        MessageBox.Show(sMessage, "Incorrect Format", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
     End Sub
 
@@ -36,7 +36,7 @@ Partial Public Class Form1
     ''' match is a substring test, the order of lines in the file decides which definition wins.
     ''' </summary>
     Public Sub subSetDefaultFormatsOutput()
-        Dim sInFormat As String
+        Dim sMessage As String
         Try
             Dim sFormat As String
             Dim sStringLine As String
@@ -83,9 +83,9 @@ Partial Public Class Form1
         End Try
 
         'If no match exit sub and exit with no selection
-        sInFormat = "The header row codeing in the 'PELVILIA File Formats.txt'" & Chr(13)
-        sInFormat = sInFormat & "is not correct.  Please revise this file."
-        MessageBox.Show(sInFormat, "Incorrect Format", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        sMessage = "The header row codeing in the 'PELVILIA File Formats.txt'" & Chr(13)
+        sMessage = sMessage & "is not correct.  Please revise this file."
+        MessageBox.Show(sMessage, "Incorrect Format", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
     End Sub
 

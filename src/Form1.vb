@@ -73,7 +73,7 @@ Partial Public Class Form1
     Friend WithEvents gbElevUnitsInputFile As System.Windows.Forms.GroupBox
     Friend WithEvents Timer1 As System.Windows.Forms.Timer
     Friend WithEvents mnuF1 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem1 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuTools As System.Windows.Forms.MenuItem
     Friend WithEvents mnuApplyAdjustments As System.Windows.Forms.MenuItem
     Friend WithEvents mnuDNRGarmin As System.Windows.Forms.MenuItem
 #End Region

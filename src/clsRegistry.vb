@@ -8,23 +8,23 @@ Imports Microsoft.Office.Interop
 ''' in key "Software\Tool\Units".
 ''' </summary>
 Public Class clsRegistry
-    Private regVersion As RegistryKey
+    Private regKey As RegistryKey
 
     'Create or open registry key
     Public Function fcnCreatePath(ByVal Path As String, ByVal Name As String) As String
         'If the subkey is present, open it.
-        regVersion = Registry.CurrentUser.OpenSubKey(Path & Name, True)
+        regKey = Registry.CurrentUser.OpenSubKey(Path & Name, True)
         'If the subkey is not present, create it
-        If regVersion Is Nothing Then
-            regVersion = Registry.CurrentUser.CreateSubKey(Path & Name)
+        If regKey Is Nothing Then
+            regKey = Registry.CurrentUser.CreateSubKey(Path & Name)
         End If
     End Function
 
     'Set a value to a Key
     Public Function fcnSetValue(ByVal Path As String, ByVal Name As String, ByVal Value As String) As String
         fcnCreatePath(Path, Name)
-        regVersion.SetValue(Name, Value)
-        regVersion.Close()
+        regKey.SetValue(Name, Value)
+        regKey.Close()
     End Function
 
     'Get a value from a Key
@@ -32,8 +32,8 @@ Public Class clsRegistry
         ' A read also creates the key when it is missing.
         fcnCreatePath(Path, Name)
         'Set a default value if no value is returned
-        Dim strValue As String = Convert.ToString(regVersion.GetValue(Name, DefaultValue))
-        regVersion.Close()
+        Dim strValue As String = Convert.ToString(regKey.GetValue(Name, DefaultValue))
+        regKey.Close()
         Return strValue
     End Function
 End Class
