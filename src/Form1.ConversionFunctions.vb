@@ -480,7 +480,6 @@ Partial Public Class Form1
     Dim arrOutputFile(,) As String
   Dim iNoColumns, iNoRows As Integer
   Dim sReturnField As String
-  Dim sFullRecord As String
   Dim srReader As System.IO.StreamReader
   Dim iCountLines As Integer
 
@@ -581,7 +580,6 @@ Partial Public Class Form1
             For i = 0 To iNoColumns - 1
               iColWidth = FormatLetters.Length
               sReturnField = fcnExtractField(sLine, i, RowSep, iColWidth)
-              sFullRecord = fcnExtractField(sLine, i, RowSep)
               arrOutputFile.SetValue(sReturnField, iRow, i)
               If i = iNoColumns - 1 Then
                 iRow = iRow + 1

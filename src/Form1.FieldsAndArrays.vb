@@ -203,9 +203,8 @@ Partial Public Class Form1
                     LettersArr = FieldsArrayList.Item(i)
                     HeaderRowArray = fcnReturnValidLetters(LettersArr, 0)
                     HeaderColsArrList.Add(HeaderRowArray)
-                    Dim sLeftHand, sRightHand As String
+                    Dim sLeftHand As String
                     sLeftHand = fcnConvertArrayToString1(HeaderColsArray)
-                    sRightHand = fcnConvertArrayToString1(HeaderRowArray)
                     'Here we will find what letters are in our returned set
                     Dim iLetterLocation As Integer
                     Dim LayoutCols(HeaderRowArray.Length - 1) As Integer
@@ -549,8 +548,7 @@ Partial Public Class Form1
         'Each element of column code array specifies the width of the data element contained
         'the Line string.
 
-        Dim LineLen, i, j, GrandTotColCodes, ColWidth As Integer
-        LineLen = VB.Len(Line)
+        Dim i, j, GrandTotColCodes, ColWidth As Integer
         ColWidth = Convert.ToInt32(ColCode.GetValue(ColumnNo))
         GrandTotColCodes = ColCode.Length 'returns number of letter codes returned
         If ColumnNo = 0 Then

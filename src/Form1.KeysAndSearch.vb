@@ -17,19 +17,17 @@ Partial Public Class Form1
     ''' ReturnLeftCharacters it gives "a,b".
     ''' </summary>
     Function fcnInString2(ByVal LongString As String, ByVal SearchChar As String, ByVal NumberOfSearches As Integer, Optional ByVal EndMarker As String = "", Optional ByVal ReturnLeftCharacters As Boolean = False) As String
-        Dim lngLineLen As Integer
+        Dim EndMarkerPos As Integer
         Dim i As Integer
         Dim FoundPos As Integer
         Dim StringTemp As String
-        Dim SearchCharLen As Integer
         Dim NumFound As Integer
-        Dim LastSearchChar As Integer
+        Dim LenLongString As Integer
         Dim strAnswer As String
         Dim strAnswer2 As String
 
         FoundPos = InStr(LongString, SearchChar)
-        LastSearchChar = Len(LongString)
-        SearchCharLen = Len(SearchChar)
+        LenLongString = Len(LongString)
         ' A count of zero, or a SearchChar that does not occur, returns blank. A negative count
         ' never matches either, so it also returns blank.
         If NumberOfSearches = 0 Or FoundPos = 0 Then
@@ -38,7 +36,7 @@ Partial Public Class Form1
         End If
 
         ' Characters are compared one at a time, so SearchChar is taken as a single character.
-        For i = FoundPos To LastSearchChar
+        For i = FoundPos To LenLongString
             StringTemp = Mid(LongString, i, 1)
             If StringTemp = SearchChar Then
                 NumFound = NumFound + 1
@@ -48,11 +46,11 @@ Partial Public Class Form1
                     ' follows, the outer loop goes on, the count passes NumberOfSearches and the
                     ' result is blank.
                     If EndMarker <> "" Then
-                        For lngLineLen = i + 1 To LastSearchChar
-                            StringTemp = Mid(LongString, lngLineLen, 1)
+                        For EndMarkerPos = i + 1 To LenLongString
+                            StringTemp = Mid(LongString, EndMarkerPos, 1)
                             If StringTemp = EndMarker Then
                                 If ReturnLeftCharacters = False Then
-                                    strAnswer = Mid(LongString, i + 1, lngLineLen - i - 1)
+                                    strAnswer = Mid(LongString, i + 1, EndMarkerPos - i - 1)
                                     fcnInString2 = strAnswer
                                 Else
                                     ' Even with ReturnLeftCharacters, an EndMarker must still
@@ -62,11 +60,11 @@ Partial Public Class Form1
                                 End If
                                 Exit Function
                             End If
-                        Next lngLineLen
+                        Next EndMarkerPos
                     ElseIf ReturnLeftCharacters = False Then
                         ' Mid clamps a length running past the end, so this returns everything
                         ' after the match.
-                        strAnswer2 = Mid(LongString, i + 1, LastSearchChar)
+                        strAnswer2 = Mid(LongString, i + 1, LenLongString)
                         fcnInString2 = strAnswer2
                         Exit Function
                     Else

@@ -16,7 +16,6 @@ Partial Public Class Form1
             If File.Exists(sFullPathUnitsFileName) = True Then
                 File.Delete(sFullPathUnitsFileName)
             End If
-            Dim NoOfLines As Integer = 9
             ' Each factor is the length of one international foot in that unit, e.g. 100
             ' international feet is 30.48 meters. fcnConversionFormula reads these lines back as a
             ' name and a factor.

@@ -701,7 +701,6 @@ NextrecordOut:
             'If file sucessfully deleted, then create new file
 
             'PENZD fixed width
-            Dim iSpecialLineCount As Integer = 9
             ' This record starts with ";", so subPopulateFormatComboBoxes treats it as a comment
             ' and never lists it.
             sString = ";" & Chr(34) & "PENZD_FW: Point Name, Easting, Northing, Elevation, Description"

@@ -56,7 +56,6 @@ Public Class TextHelpers
         ' both give "", so callers cannot tell them apart.
         If SearchPos = 0 Then Return ""
 
-        NewString = Mid(LongString, SearchPos + LenSearchString, LenLongString)
         ' Return string including starting at the search string.
         If IncludeSearchString Then
             NewString = Mid(LongString, SearchPos, LenLongString)
@@ -81,16 +80,12 @@ Public Class TextHelpers
     Public Function fcnInString(ByVal LongString As String, ByVal SearchString As String, ByVal StartPos As Integer,
                                 Optional ByVal Length As Integer = 99) As String
         Dim SearchPos As Integer
-        Dim LenLongString As Integer
-        Dim LenSearchString As Integer
         Dim NewString As String
 
         ' The cut starts StartPos characters after the first character of SearchString and takes
         ' up to Length characters. Example: "ID=AB1234" with "=" and StartPos 1 finds "=" at 3 and
         ' returns "AB1234".
         SearchPos = InStr(LongString, SearchString)
-        LenLongString = Len(LongString)
-        LenSearchString = Len(SearchString)
 
         ' If SearchString is absent, SearchPos is 0, so StartPos is counted from the start of
         ' LongString and must then be 1 or more or Mid throws.
@@ -178,7 +173,6 @@ Public Class TextHelpers
         ' "12.5 ft" with " " gives "12.5" or "12.5 ". EndChar must be exactly one character.
         Dim SearchPos As Integer
         Dim LenLongString As Integer
-        Dim LenEndChar As Integer
 
         ' Test length of search string (must be 1)
         If Len(EndChar) <> 1 Then Return ""
@@ -192,7 +186,6 @@ Public Class TextHelpers
         Dim [Char] As String
         Dim NewString As String
         LenLongString = Len(LongString)
-        LenEndChar = Len(EndChar)
         ' Ctr starts on the first EndChar, so the loop always returns on its first pass.
         For Ctr = SearchPos To LenLongString
             [Char] = Mid(LongString, Ctr, 1)
@@ -226,7 +219,6 @@ Public Class TextHelpers
         ' SearchChar itself.
         Dim SearchPos As Integer
         Dim LenLongString As Integer
-        Dim LenEndChar As Integer
 
         ' Test length of search string (must be 1)
         If Len(SearchChar) <> 1 Then Return ""
@@ -241,7 +233,6 @@ Public Class TextHelpers
         Dim [Char] As String
         Dim NewString As String
         LenLongString = Len(LongString)
-        LenEndChar = Len(SearchChar)
         ' Find the search character
         For Ctr1 = SearchPos To LenLongString
             [Char] = Mid(LongString, Ctr1, 1)
@@ -282,7 +273,6 @@ Public Class TextHelpers
         ' a count above the number present.
         Dim SearchPos As Integer
         Dim LenLongString As Integer
-        Dim LenSearchString As Integer
         Dim Ctr As Integer
         Dim SearchStringNum As Integer
         Dim [Char] As String
@@ -290,7 +280,6 @@ Public Class TextHelpers
 
         SearchPos = InStr(LongString, SearchChar)
         LenLongString = Len(LongString)
-        LenSearchString = Len(SearchChar)
 
         ' Get number of characters from start to end position
         If NoOfSearchChars = 0 Then Return ""
@@ -335,16 +324,13 @@ Public Class TextHelpers
         Dim SearchPos As Integer
         Dim LenLongString As Integer
         Dim NoOfEndCharsFound As Integer
-        Dim LenSearchString As Integer
         Dim Ctr1 As Integer
         Dim StartStringNum As Integer
         Dim [Char] As String
-        Dim EndCharPos As Integer
         Dim NewString As String
 
         SearchPos = InStr(LongString, SearchChar)
         LenLongString = Len(LongString)
-        LenSearchString = Len(SearchChar)
 
         ' Get number of characters from start to end position
         If NoOfSearchChars = 0 Then Return ""
@@ -358,7 +344,6 @@ Public Class TextHelpers
                 If NoOfSearchChars = StartStringNum Then
                     If EndChar <> "" Then
                         ' When the character is found look for the end character 
-                        EndCharPos = Ctr1
                         For Ctr2 As Integer = (Ctr1 + 1) To LenLongString
                             [Char] = Mid(LongString, Ctr2, 1)
                             ' When the character is found look for the end character
@@ -404,16 +389,13 @@ Public Class TextHelpers
         Dim SearchPos As Integer
         Dim LenLongString As Integer
         Dim NoOfEndCharsFound As Integer
-        Dim LenSearchString As Integer
         Dim Ctr1 As Integer
         Dim StartStringNum As Integer
         Dim [Char] As String
-        Dim EndCharPos As Integer
         Dim NewString As String
 
         SearchPos = InStr(LongString, SearchChar)
         LenLongString = Len(LongString)
-        LenSearchString = Len(SearchChar)
 
         ' Get number of characters from start to end position
         If NoOfSearchChars = 0 Then Return ""
@@ -427,7 +409,6 @@ Public Class TextHelpers
                 If NoOfSearchChars = StartStringNum Then
                     If EndChar <> "" Then
                         ' When the character is found look for the end character 
-                        EndCharPos = Ctr1
                         For Ctr2 As Integer = (Ctr1 + 1) To LenLongString
                             [Char] = Mid(LongString, Ctr2, 1)
                             ' When the character is found look for the end character
